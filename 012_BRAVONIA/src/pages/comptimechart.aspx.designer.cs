@@ -1,0 +1,9 @@
+namespace BRAVONIA.pages
+{
+    public partial class comptimechart
+    {
+        protected global::System.Web.UI.HtmlControls.HtmlForm form1;
+
+        protected global::System.Web.UI.HtmlControls.HtmlGenericControl chartdiv;
+    }
+}
