@@ -1,7 +1,6 @@
 Option Strict On
 Option Explicit On
 Imports System.Data
-Imports System.Data.OleDb
 ''' <summary>
 ''' Keeps the loaded IDs in their list order and maps each list position to its ID and each ID
 ''' back to its position.

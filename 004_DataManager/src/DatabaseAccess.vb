@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 
 Public Class DatabaseAccess
     ''' <summary>
@@ -62,8 +61,8 @@ Public Class DatabaseAccess
     ''' </summary>
     Public Sub GetData(ByRef DataSet As DataSet, ByVal Query As String, Optional ByVal TableName As String = "Table")
         Try
-            Dim adapter As OleDb.OleDbDataAdapter
-            adapter = New OleDb.OleDbDataAdapter(Query, Connection)
+            Dim adapter As OleDbDataAdapter
+            adapter = New OleDbDataAdapter(Query, Connection)
             Connection.Open()
             adapter.Fill(DataSet, TableName)
         Catch ex As Exception

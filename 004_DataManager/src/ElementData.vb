@@ -1,5 +1,4 @@
 Imports System.Collections
-Imports System.Data.OleDb
 
 Public Class ElementData
     ''' <summary>

@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 
 Public Class LightpathData
     ''' <summary>

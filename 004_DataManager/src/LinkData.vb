@@ -1,5 +1,4 @@
 Imports System.Collections
-Imports System.Data.OleDb
 Imports System.Math
 
 Public Class LinkData
@@ -68,8 +67,8 @@ Public Class LinkData
     ''' The adapter runs Query as given, and the rows land in TableName.
     ''' </summary>
     Sub GetData(ByRef DataSet As DataSet, ByVal Query As String, Optional ByVal TableName As String = "BackboneLink")
-        Dim adapter As OleDb.OleDbDataAdapter
-        adapter = New OleDb.OleDbDataAdapter(Query, Connection)
+        Dim adapter As OleDbDataAdapter
+        adapter = New OleDbDataAdapter(Query, Connection)
         Connection.Open()
         adapter.Fill(DataSet, TableName)
         Connection.Close()
@@ -107,16 +106,18 @@ Public Class LinkData
         strSQL = String.Format("SELECT ID FROM(LINK) WHERE " _
                                & " (SrcID = {0}) AND (DestID = {1}) OR (SrcID = {1}) AND (DestID = {0})", _
                                 ElementID1, ElementID2)
+        Dim DataReader As OleDbDataReader = Nothing
         Try
             Connection.Open()
             cmd.CommandText = strSQL
-            Dim DataReader As OleDbDataReader = cmd.ExecuteReader
+            DataReader = cmd.ExecuteReader
             DataReader.Read()
             If DataReader.IsDBNull(0) Then Throw New Exception("No link exsists")
             Return DataReader.GetInt32(0)
         Catch ex As Exception
             Throw ex
         Finally
+            If DataReader IsNot Nothing Then DataReader.Close()
             Connection.Close()
         End Try
     End Function

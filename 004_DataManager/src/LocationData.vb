@@ -1,5 +1,4 @@
 Imports System.Collections
-Imports System.Data.OleDb
 
 Public Class LocationData
     ''' <summary>
@@ -76,8 +75,8 @@ Public Class LocationData
     End Sub
 
     Sub GetData(ByRef DataSet As DataSet, ByVal Query As String, Optional ByVal TableName As String = "Location")
-        Dim adapter As OleDb.OleDbDataAdapter
-        adapter = New OleDb.OleDbDataAdapter(Query, Connection)
+        Dim adapter As OleDbDataAdapter
+        adapter = New OleDbDataAdapter(Query, Connection)
         Connection.Open()
         adapter.Fill(DataSet, TableName)
         Connection.Close()
