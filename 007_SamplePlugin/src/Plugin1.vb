@@ -54,9 +54,9 @@ Public Class Plugin1
         sb.AppendFormat("Number of OXCs: {0}{1}", _
                 _dAccess.Element.Count(ElementType.OXC), ControlChars.NewLine)
         sb.AppendFormat("Number of Access Routers: {0}{1}", _
-                _dAccess.Element.Count(ElementType.ER_Access), ControlChars.NewLine)
+                _dAccess.Element.Count(ElementType.ACCESS_ROUTER), ControlChars.NewLine)
         sb.AppendFormat("Number of Backbone Routers: {0}{1}", _
-                _dAccess.Element.Count(ElementType.ER_Backbone), ControlChars.NewLine)
+                _dAccess.Element.Count(ElementType.BACKBONE_ROUTER), ControlChars.NewLine)
         sb.AppendFormat("Number of Multiplexers: {0}{1}", _
                 _dAccess.Element.Count(ElementType.MUX), ControlChars.NewLine)
 
