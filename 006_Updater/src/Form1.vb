@@ -35,7 +35,7 @@ Public Class Form1
 
         Dim xmlUpdateReader As New XmlDocument
         xmlUpdateReader.XmlResolver = Nothing
-        Dim request As WebRequest = WebRequest.Create("http://updates.example/UpdateConfig.xml")
+        Dim request As WebRequest = WebRequest.Create(My.Settings.UpdateConfigURL)
         Dim policy As New RequestCachePolicy(RequestCacheLevel.Reload)
 
         request.CachePolicy = policy
@@ -221,7 +221,7 @@ Public Class Form1
         Dim filePath As String
 
         For Each filePath In Directory.GetFiles(My.Application.Info.DirectoryPath + "\Updates")
-            File.Copy(filePath, My.Application.Info.DirectoryPath + filePath.Substring(filePath.LastIndexOf("\")), True)
+            File.Copy(filePath, Path.Combine(My.Application.Info.DirectoryPath, Path.GetFileName(filePath)), True)
             File.Delete(filePath)
         Next
 
