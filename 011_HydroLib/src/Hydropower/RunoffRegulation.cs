@@ -85,10 +85,9 @@ namespace HydroLib.Hydropower
             InitializeRegulatediadt();
 
             // startingIndexInTable is not reset, so a second call continues from where the first
-            // stopped. A final period that starts at the last index is not processed, and its
-            // value stays 0. FindRegulationPeriod must return an index no smaller than its
+            // stopped. FindRegulationPeriod must return an index no smaller than its
             // argument for the loop to advance.
-            while(startingIndexInTable < iadt.IntervalAverageDischarges.Count-1)
+            while(startingIndexInTable < iadt.IntervalAverageDischarges.Count)
             {
                 endingIndexInTable = FindRegulationPeriod(startingIndexInTable);
                 rmc = CreateResidualMassCurve(startingIndexInTable, endingIndexInTable);
