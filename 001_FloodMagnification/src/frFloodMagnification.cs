@@ -279,12 +279,12 @@ namespace FloodMagnification
             {
                 string filename = fBDSave.SelectedPath;
                 // Files get fixed names inside the chosen folder.
-                ResultSaver.SaveToCSV(filename + "\\成果表.csv", dGVFlood);
-                ResultSaver.SaveToTextFile(filename + "\\参数.txt", mps.ToString());
+                ResultSaver.SaveToCSV(System.IO.Path.Combine(filename, "成果表.csv"), dGVFlood);
+                ResultSaver.SaveToTextFile(System.IO.Path.Combine(filename, "参数.txt"), mps.ToString());
                 // The selection line is removed so the saved image leaves it out. It is added back
                 // at the middle index, not at the scrollbar position.
                 MyChartForFloodMagnification.DeleteSeries(chart, "数据点选择线");
-                chart.GetChartBitmap().Save(filename + "\\洪水过程图.bmp");
+                chart.GetChartBitmap().Save(System.IO.Path.Combine(filename, "洪水过程图.bmp"));
                 MyChartForFloodMagnification.AddSelectionLine(chart, "数据点选择线", designFlood, designFlood.DischargeHydrograph.Count / 2);
                 MessageBox.Show("保存完毕！");
             }

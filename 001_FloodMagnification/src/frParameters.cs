@@ -1,9 +1,6 @@
 using System;
 using System.Windows.Forms;
 using HydroLib.Data;
-using HydroLib.Chart;
-using HydroLib.MathLib;
-using HydroLib.LabelControl;
 using dotnetCHARTING;
 
 namespace FloodMagnification
