@@ -12,8 +12,8 @@ Public Class BankDetailsForm
         ' Titre de la feuille
         Me.Text = "Compte Manager"
 
-        Dim ma_connection As New System.Data.OleDb.OleDbConnection
-        Dim mon_adapter As System.Data.OleDb.OleDbDataAdapter
+        Dim ma_connection As New OleDbConnection
+        Dim mon_adapter As OleDbDataAdapter
         Dim ma_dataset As New System.Data.DataSet
 
         ' The file is looked up in the current working directory, not the program's folder.
@@ -22,7 +22,7 @@ Public Class BankDetailsForm
         ma_connection.Open()
         'création de l'adapter
         Dim requete As String = "SELECT * FROM compte where id_compte like ?"
-        mon_adapter = New System.Data.OleDb.OleDbDataAdapter(requete, ma_connection)
+        mon_adapter = New OleDbDataAdapter(requete, ma_connection)
         ' OLE DB matches "?" placeholders by order, not by name. With no wildcard in the value,
         ' "like" acts as an equality test.
         mon_adapter.SelectCommand.Parameters.AddWithValue("id_compte", CStr(ModDeclaration.ID_Compte))

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Data.OleDb
 
 ''' <summary>
 ''' Shared database state for the whole program. Connection, Adapter and Records are reused by every
@@ -312,10 +311,10 @@ Module ModBDD
         If Records.Tables("operations").Rows(0).IsNull("etat") Then
             Records.Tables("operations").Rows(0)(11) = "*"
             ' ligne is the grid row index and must be within DataGridView1's rows.
-            FrmMain.DataGridView1(1, ligne).Value = New Bitmap(System.IO.Directory.GetCurrentDirectory + "\images\vert.png")
+            FrmMain.DataGridView1(1, ligne).Value = New Bitmap(System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "images", "vert.png"))
         Else
             Records.Tables("operations").Rows(0)(11) = DBNull.Value
-            FrmMain.DataGridView1(1, ligne).Value = New Bitmap(System.IO.Directory.GetCurrentDirectory + "\images\red.png")
+            FrmMain.DataGridView1(1, ligne).Value = New Bitmap(System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "images", "red.png"))
         End If
         Adapter.Update(Records, "operations")
 
@@ -447,9 +446,9 @@ Module ModBDD
 
             ' The "*" text in column 1 is replaced by the green or red image.
             If Liste_Operation(i1, 1) = "*" Then
-                FrmMain.DataGridView1(1, i1).Value = New Bitmap(System.IO.Directory.GetCurrentDirectory + "\images\vert.png")
+                FrmMain.DataGridView1(1, i1).Value = New Bitmap(System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "images", "vert.png"))
             Else
-                FrmMain.DataGridView1(1, i1).Value = New Bitmap(System.IO.Directory.GetCurrentDirectory + "\images\red.png")
+                FrmMain.DataGridView1(1, i1).Value = New Bitmap(System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory, "images", "red.png"))
             End If
         Next i1
         FrmMain.DataGridView1.Visible = True
@@ -522,13 +521,12 @@ Module ModBDD
                     somme = Records.Tables("auto").Rows(i)(7) & " €"
                 End If
 
-                Dim Newrow(5) As String
+                Dim Newrow(4) As String
                 Newrow(0) = id_op
                 Newrow(1) = Records.Tables("auto").Rows(i)(2)
                 Newrow(2) = nom_compte
                 Newrow(3) = libelle
                 Newrow(4) = somme
-                Newrow(5) = "toto"
                 FrmMain.DataGridView2.Rows.Add(Newrow)
                 i = i + 1
             Loop

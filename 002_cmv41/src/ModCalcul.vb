@@ -15,7 +15,7 @@ Module ModCalcul
         Connection.Open()
         sql = "SELECT * FROM operations where id_dossier like " & ID_Dossier & " order by date1 DESC"
 
-        Adapter = New OleDb.OleDbDataAdapter(sql, Connection)
+        Adapter = New OleDbDataAdapter(sql, Connection)
         Adapter.Fill(Records, "operations")
 
         solde = 0
@@ -76,7 +76,7 @@ Module ModCalcul
         Connection.Open()
 
         sql = "SELECT * FROM operations where id_dossier like " & ID_Dossier & " AND id_compte like " & ID_Compte & " order by date1 DESC"
-        Adapter = New OleDb.OleDbDataAdapter(sql, Connection)
+        Adapter = New OleDbDataAdapter(sql, Connection)
         Adapter.Fill(Records, "operations")
 
         solde = 0
@@ -113,7 +113,7 @@ Module ModCalcul
 
         ' Calcul du solde des enveloppes 
         sql = "SELECT * FROM env where id_dossier like " & ID_Dossier & " AND id_compte like " & ID_Compte
-        Adapter = New OleDb.OleDbDataAdapter(sql, Connection)
+        Adapter = New OleDbDataAdapter(sql, Connection)
         Adapter.Fill(Records, "env")
 
         For i = 0 To Records.Tables("env").Rows.Count - 1
@@ -147,10 +147,10 @@ Module ModCalcul
         Dim i As Integer
         Dim nbr As Integer
         Dim dernierjour As Date
-        Dim cmdsix As OleDb.OleDbCommandBuilder
+        Dim cmdsix As OleDbCommandBuilder
         Dim drEtendu As DataRow
         Dim dataset As New DataSet()
-        Dim myAdapter As OleDb.OleDbDataAdapter
+        Dim myAdapter As OleDbDataAdapter
 
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory() & "\data.mdb"
         Connection.Open()
@@ -158,10 +158,10 @@ Module ModCalcul
         sql = "SELECT * FROM auto where id_dossier like '" & ID_Dossier & "'"
         Dim sql_operations As String = "SELECT * FROM operations where id_dossier like '998'"
 
-        Adapter = New OleDb.OleDbDataAdapter(sql, Connection)
+        Adapter = New OleDbDataAdapter(sql, Connection)
         ' The command builder on this adapter derives the INSERT from its SELECT; each new row
         ' carries the dossier and account of its recurring entry.
-        myAdapter = New OleDb.OleDbDataAdapter(sql_operations, Connection)
+        myAdapter = New OleDbDataAdapter(sql_operations, Connection)
 
         Adapter.Fill(Records, "auto")
         myAdapter.Fill(dataset, "operations")
@@ -176,7 +176,7 @@ Module ModCalcul
             ' rest are posted on later runs as the due date stays behind Now.
             If dernierjour >= Records.Tables("auto").Rows(i).Item(4) Then
 
-                Dim cb As New OleDb.OleDbCommandBuilder(myAdapter)
+                Dim cb As New OleDbCommandBuilder(myAdapter)
 
                 drEtendu = dataset.Tables("operations").NewRow()
 
@@ -227,7 +227,7 @@ Module ModCalcul
                     dernierjour = DateAdd("m", 3, Records.Tables("auto").Rows(i).Item(4))
                 End If
 
-                cmdsix = New OleDb.OleDbCommandBuilder(Adapter)
+                cmdsix = New OleDbCommandBuilder(Adapter)
 
                 Records.Tables("auto").Rows(i).Item(4) = dernierjour
                 Adapter.Update(Records, "auto")
@@ -258,7 +258,7 @@ Module ModCalcul
         Dim nbr As Integer
         Dim dernierjour As Date
         Dim dernierjour2 As String
-        Dim cmdsix As OleDb.OleDbCommandBuilder
+        Dim cmdsix As OleDbCommandBuilder
         Dim somme As Decimal
 
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory() & "\data.mdb"
@@ -266,7 +266,7 @@ Module ModCalcul
 
         sql = "SELECT * FROM env where id_dossier like '" & ID_Dossier & "'"
 
-        Adapter = New OleDb.OleDbDataAdapter(sql, Connection)
+        Adapter = New OleDbDataAdapter(sql, Connection)
         Adapter.Fill(Records, "env")
 
         nbr = Records.Tables("env").Rows.Count
@@ -315,7 +315,7 @@ Module ModCalcul
                 ' The next date is written as a short-date string in the current culture's format.
                 dernierjour2 = FormatDateTime(dernierjour, DateFormat.ShortDate)
 
-                cmdsix = New OleDb.OleDbCommandBuilder(Adapter)
+                cmdsix = New OleDbCommandBuilder(Adapter)
 
                 Records.Tables("env").Rows(i).Item(6) = dernierjour2
                 Records.Tables("env").Rows(i).Item(5) = somme
