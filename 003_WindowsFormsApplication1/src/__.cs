@@ -11,7 +11,7 @@ namespace WindowsFormsApplication1
     /// <summary>
     /// 关于
     /// </summary>
-    public class 关于 : System.Windows.Forms.Form
+    public partial class 关于 : System.Windows.Forms.Form
     {
         /// <summary>
         /// 确定

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace WindowsFormsApplication1
 {
-    public class 删除试题 : Form
+    public partial class 删除试题 : Form
     {
         private Database db;
         private IContainer components;

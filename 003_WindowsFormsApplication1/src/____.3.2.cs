@@ -7,7 +7,7 @@ using Microsoft.Office.Interop.Word;
 
 namespace WindowsFormsApplication1
 {
-    public class 整合设置 : Form
+    public partial class 整合设置 : Form
     {
         private Database db;
         private IContainer components;

@@ -11,7 +11,7 @@ namespace WindowsFormsApplication1
     /// <summary>
     /// 观看放映 的摘要说明。
     /// </summary>
-    public class 观看放映 : System.Windows.Forms.Form
+    public partial class 观看放映 : System.Windows.Forms.Form
     {
         //数据库操作类变量。
         private Database Db;

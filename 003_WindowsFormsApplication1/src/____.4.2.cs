@@ -8,7 +8,7 @@ using System.Runtime.CompilerServices;
 
 namespace WindowsFormsApplication1
 {
-    public class 搜索试题 : Form
+    public partial class 搜索试题 : Form
     {
         private Database db;
         private IContainer components;

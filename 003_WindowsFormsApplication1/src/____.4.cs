@@ -7,7 +7,7 @@ namespace WindowsFormsApplication1
 	/// <summary>
 	/// 系统设置 的摘要说明。
 	/// </summary>
-	public class 系统设置: System.Windows.Forms.Form
+	public partial class 系统设置: System.Windows.Forms.Form
 	{
 		Database Db;
 		private System.ComponentModel.IContainer components;

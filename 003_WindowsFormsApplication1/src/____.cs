@@ -8,7 +8,7 @@ namespace WindowsFormsApplication1
     /// Dialog for saving document pages in batches. StartPage keeps the first page of the range
     /// while the dialog is open.
     /// </summary>
-    public class 批量保存 : Form
+    public partial class 批量保存 : Form
     {
         private int StartPage;
         private IContainer components;

@@ -10,7 +10,7 @@ using Microsoft.Office.Interop.Word;
 
 namespace WindowsFormsApplication1
 {
-    public class 试题重复检测 : Form
+    public partial class 试题重复检测 : Form
     {
         /// <summary>
         /// GetCursorPos returns screen coordinates, so convert them with PointToClient before

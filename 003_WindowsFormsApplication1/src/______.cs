@@ -3,10 +3,8 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Management;
-using Aspose.Words.Drawing;
 using WindowsFormsApplication1;
 using System.Threading;
-using Aspose.Words;
 
 
 namespace WindowsFormsApplication1
@@ -14,7 +12,7 @@ namespace WindowsFormsApplication1
     /// <summary>
     /// 设置导出样式
     /// </summary>
-    public class 导出试卷设置 : System.Windows.Forms.Form
+    public partial class 导出试卷设置 : System.Windows.Forms.Form
   {
       /// <summary>
       /// 颜色按钮
