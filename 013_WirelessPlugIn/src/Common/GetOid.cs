@@ -721,9 +721,7 @@ namespace WirelessPlugIn.Common
            }
            try
            {
-               // This reads the same key as SwitchIP above, so Radiooid and SwitchIP always hold
-               // the same value.
-               apentity.Radiooid = System.Configuration.ConfigurationSettings.AppSettings["ManagedAPSwitchIpAddress_" + DeviceType].ToString();
+               apentity.Radiooid = System.Configuration.ConfigurationSettings.AppSettings["ManagedAPRadio_" + DeviceType].ToString();
            }
            catch
            {

@@ -1,0 +1,36 @@
+using System.Data;
+using WirelessPlugIn.Common;
+
+namespace WirelessPlugIn.Monitor
+{
+    /// <summary>
+    /// Global status: the totals over all switches of access points, clients, WLAN use and traffic.
+    /// </summary>
+    public class GlobalOne : DeviceView
+    {
+        public GlobalOne(Form3 form)
+        {
+            DataTable table = NewTable("Item", "Value");
+            Read(delegate
+            {
+                string[] names = { "Total Access Points", "Managed Access Points", "Discovered Access Points", "Connection Failed Access Points",
+                    "Rogue Access Points", "Standalone Access Points", "Total Clients", "Authenticated Clients", "Detected Clients",
+                    "WLAN Utilization (%)", "WLAN Bytes Transmitted", "WLAN Bytes Received", "WLAN Packets Transmitted", "WLAN Packets Received",
+                    "WLAN Bytes Transmit Dropped", "WLAN Bytes Receive Dropped" };
+                long[] totals = new long[names.Length];
+                foreach (Device device in Device.Switches())
+                {
+                    SwitchEntity oid = Oids.GetSwitchEntityGlobal(device.Model);
+                    string[] oids = { oid.TotalAccessPoints, oid.ManagedAccessPoints, oid.DiscoveredAccessPoints, oid.ConnectionFailedAccessPoints,
+                        oid.RougeAccessPoints, oid.StandaloneAccessPoints, oid.TotalClients, oid.AuthenticatedClients, oid.DetectedClients,
+                        oid.WlanUtilization, oid.WlanBytesTransmitted, oid.WlanBytesReceived, oid.WlanPacketsTransmitted, oid.WlanPacketsReceived,
+                        oid.WlanBytesTransmitDropped, oid.WlanBytesReceiveDropped };
+                    Snmp.SnmpClient snmp = device.Reader();
+                    for (int i = 0; i < oids.Length; i++) totals[i] += Number(snmp.Get(oids[i]));
+                }
+                for (int i = 0; i < names.Length; i++) table.Rows.Add(names[i], totals[i]);
+                AddGrid(table);
+            });
+        }
+    }
+}
