@@ -1,6 +1,8 @@
 // Part of the SQL Server stand-in (see TSqlProvider.cs): the rewriting of T-SQL into MariaDB's SQL.
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
+using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using MySqlConnector;
@@ -10,23 +12,35 @@ namespace TSqlOnMariaDb
     public static class TSql
     {
         /// <summary>
-        /// Rewrites the T-SQL constructs the pages use; string literals are left as they are. The server
-        /// runs with lower_case_table_names=1, so names keep their case.
+        /// Rewrites the T-SQL constructs the pages use. String literals are set aside first and put back
+        /// unchanged, but for dates written month/day/year, which become year-month-day. The server runs with
+        /// lower_case_table_names=1, so names keep their case.
         /// </summary>
         public static string Rewrite(string sql, TSqlConnection connection = null)
         {
+            var literals = new List<string>();
+            string masked = Mask(sql, literals);
             var result = new StringBuilder();
-            foreach (string statement in Statements(sql))
+            foreach (string statement in Statements(masked))
             {
-                string s = statement;
-                Match exec = Regex.Match(s, @"^\s*exec(?:ute)?\s+(?:dbo\.)?(\w+)\s*(.*?)\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+                string s = statement.Trim();
+                Match exec = Regex.Match(s, @"^\s*exec(?:ute)?\s+(?:dbo\.)?(\w+)\s*(.*?)\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
                 if (exec.Success)
                 {
                     s = "CALL " + exec.Groups[1].Value + "(" + exec.Groups[2].Value + ")";
+                    Match first = Regex.Match(exec.Groups[2].Value, "^\u0001(\\d+)\u0001");
+                    if (exec.Groups[1].Value.Equals("p_page_split", StringComparison.OrdinalIgnoreCase) && first.Success)
+                    {
+                        // The paged query travels as a literal: rewrite the T-SQL inside it too.
+                        int i = int.Parse(first.Groups[1].Value);
+                        string inner = literals[i].Substring(1, literals[i].Length - 2).Replace("''", "'");
+                        literals[i] = "'" + Rewrite(inner).TrimEnd(';', '\n').Replace("'", "''") + "'";
+                    }
                 }
-                result.Append(OutsideLiterals(s, Code)).Append(";\n");
+                result.Append(Code(s)).Append(";\n");
             }
-            return result.ToString();
+            for (int i = 0; i < literals.Count; i++) literals[i] = UsDate(literals[i]);
+            return Regex.Replace(result.ToString(), "\u0001(\\d+)\u0001", m => literals[int.Parse(m.Groups[1].Value)]);
         }
 
         private static string Code(string code)
@@ -36,50 +50,117 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, @"\bgetdate\s*\(\s*\)", "NOW()", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, @"\bisnull\s*\(", "IFNULL(", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, @"@@identity|\bscope_identity\s*\(\s*\)", "LAST_INSERT_ID()", RegexOptions.IgnoreCase);
-            code = Regex.Replace(code, @"\bconvert\s*\(\s*n?varchar\s*(?:\(\s*\d+\s*\))?\s*,\s*([^,()]+(?:\([^()]*\))?)\s*,\s*(23|111|120)\s*\)", m =>
-                "DATE_FORMAT(" + m.Groups[1].Value + ",'" + (m.Groups[2].Value == "23" ? "%Y-%m-%d" : m.Groups[2].Value == "111" ? "%Y/%m/%d" : "%Y-%m-%d %H:%i:%s") + "')",
-                RegexOptions.IgnoreCase);
+            // cast(0x… as nvarchar(n)) holds UTF-16 text; '…'+x+'…' joins strings.
+            code = Regex.Replace(code, @"\bcast\s*\(\s*(0x[0-9a-f]+)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT($1 USING utf16le)", RegexOptions.IgnoreCase);
+            code = Regex.Replace(code, "(\u0001\\d+\u0001)\\s*\\+\\s*(CONVERT\\(0x[0-9a-fA-F]+ USING utf16le\\))\\s*\\+\\s*(\u0001\\d+\u0001)", "CONCAT($1,$2,$3)");
+            code = Regex.Replace(code, @"\btop\s+(\d+)\s+(.*)$", "$2 LIMIT $1", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+            code = Function(code, "convert", a => a.Count == 3 && Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) && DateStyles.ContainsKey(a[2])
+                ? "DATE_FORMAT(" + a[1] + ",'" + DateStyles[a[2]] + "')" : null);
+            code = Function(code, "datediff", a => a.Count != 3 ? null : DateDiff(a[0].ToLowerInvariant(), a[1], a[2]));
+            code = Function(code, "dateadd", a => a.Count != 3 || !Units.ContainsKey(a[0].ToLowerInvariant()) ? null
+                : "DATE_ADD(" + a[2] + ", INTERVAL (" + a[1] + ") " + Units[a[0].ToLowerInvariant()] + ")");
             return code;
         }
 
-        /// <summary>Applies rewrite to the text between string literals ('…' with '' inside).</summary>
-        private static string OutsideLiterals(string sql, Func<string, string> rewrite)
+        private static readonly Dictionary<string, string> DateStyles = new Dictionary<string, string> { { "23", "%Y-%m-%d" }, { "111", "%Y/%m/%d" }, { "120", "%Y-%m-%d %H:%i:%s" } };
+
+        private static readonly Dictionary<string, string> Units = new Dictionary<string, string>
         {
-            var result = new StringBuilder();
-            int start = 0;
-            for (int i = 0; i < sql.Length; i++)
+            { "d", "DAY" }, { "dd", "DAY" }, { "day", "DAY" }, { "m", "MONTH" }, { "mm", "MONTH" }, { "month", "MONTH" },
+            { "yy", "YEAR" }, { "yyyy", "YEAR" }, { "year", "YEAR" }, { "ms", "MICROSECOND" }
+        };
+
+        /// <summary>datediff counts the boundaries crossed between a and b, as T-SQL does.</summary>
+        private static string DateDiff(string unit, string a, string b)
+        {
+            switch (unit)
             {
-                if (sql[i] != '\'') continue;
-                result.Append(rewrite(sql.Substring(start, i - start)));
-                int end = i + 1;
-                while (end < sql.Length && !(sql[end] == '\'' && (end + 1 >= sql.Length || sql[end + 1] != '\''))) end += sql[end] == '\'' ? 2 : 1;
-                result.Append(sql, i, Math.Min(end + 1, sql.Length) - i);
-                i = end;
-                start = end + 1;
+                case "d": case "dd": case "day": return "DATEDIFF(" + b + ", " + a + ")";
+                case "m": case "mm": case "month": return "((YEAR(" + b + ")*12+MONTH(" + b + "))-(YEAR(" + a + ")*12+MONTH(" + a + ")))";
+                case "yy": case "yyyy": case "year": return "(YEAR(" + b + ")-YEAR(" + a + "))";
+                default: return null;
             }
-            if (start < sql.Length) result.Append(rewrite(sql.Substring(start)));
-            return result.ToString();
         }
 
-        /// <summary>The batch's statements, split at ';' outside string literals.</summary>
-        private static string[] Statements(string sql)
+        /// <summary>Replaces each call name(args) by what rewrite makes of its arguments (null keeps it).</summary>
+        private static string Function(string code, string name, Func<List<string>, string> rewrite)
         {
-            var parts = new System.Collections.Generic.List<string>();
-            var current = new StringBuilder();
-            bool literal = false;
-            foreach (char c in sql)
+            var m = Regex.Match(code, @"\b" + name + @"\s*\(", RegexOptions.IgnoreCase);
+            while (m.Success)
             {
-                if (c == '\'') literal = !literal;
-                if (c == ';' && !literal)
+                int depth = 1, i = m.Index + m.Length, argStart = i;
+                var args = new List<string>();
+                for (; i < code.Length && depth > 0; i++)
                 {
-                    parts.Add(current.ToString());
-                    current.Clear();
+                    if (code[i] == '(') depth++;
+                    else if (code[i] == ')') depth--;
+                    if ((code[i] == ',' && depth == 1) || depth == 0)
+                    {
+                        args.Add(code.Substring(argStart, i - argStart).Trim());
+                        argStart = i + 1;
+                    }
+                }
+                string replacement = depth == 0 ? rewrite(args.Select(a => Function(a, name, rewrite)).ToList()) : null;
+                if (replacement != null)
+                {
+                    code = code.Substring(0, m.Index) + replacement + code.Substring(i);
+                    m = Regex.Match(code, @"\b" + name + @"\s*\(", RegexOptions.IgnoreCase);
                     continue;
                 }
-                current.Append(c);
+                m = m.NextMatch();
             }
-            parts.Add(current.ToString());
-            return parts.FindAll(p => p.Trim().Length > 0).ToArray();
+            return code;
+        }
+
+        /// <summary>A literal that is a date as month/day/year (with a time or not) becomes year-month-day.</summary>
+        private static string UsDate(string literal)
+        {
+            DateTime d;
+            string text = literal.Substring(1, literal.Length - 2);
+            if (!Regex.IsMatch(text, @"^\d{1,2}/\d{1,2}/\d{4}( \d{1,2}:\d{2}(:\d{2})?( ?[AP]M)?)?$")) return literal;
+            return DateTime.TryParse(text, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out d)
+                ? "'" + d.ToString("yyyy-MM-dd HH:mm:ss") + "'" : literal;
+        }
+
+        /// <summary>Sets the string literals ('…' with '' inside) aside as \u0001n\u0001.</summary>
+        private static string Mask(string sql, List<string> literals)
+        {
+            return Regex.Replace(sql, "N?'(?:[^']|'')*'", m =>
+            {
+                literals.Add(m.Value.StartsWith("N") ? m.Value.Substring(1) : m.Value);
+                return "\u0001" + (literals.Count - 1) + "\u0001";
+            });
+        }
+
+        /// <summary>
+        /// The batch's statements: split at ';', and where a new SELECT, INSERT, UPDATE, DELETE or EXEC
+        /// begins outside parentheses (T-SQL needs no separator), but for the SELECT of INSERT … SELECT
+        /// and of UNION.
+        /// </summary>
+        private static List<string> Statements(string masked)
+        {
+            var parts = new List<string>();
+            int depth = 0, start = 0;
+            foreach (Match token in Regex.Matches(masked, @"\(|\)|;|\b(select|insert|update|delete|exec|execute)\b", RegexOptions.IgnoreCase))
+            {
+                string t = token.Value.ToLowerInvariant();
+                if (t == "(") { depth++; continue; }
+                if (t == ")") { depth--; continue; }
+                if (depth != 0) continue;
+                string current = masked.Substring(start, token.Index - start);
+                bool boundary = t == ";";
+                if (!boundary && current.Trim().Length > 0)
+                {
+                    string head = Regex.Match(current, @"^\s*(\w+)").Groups[1].Value.ToLowerInvariant();
+                    string before = Regex.Match(current, @"(\w+)\s*$").Groups[1].Value.ToLowerInvariant();
+                    boundary = !(t == "select" && ((head == "insert" && !Regex.IsMatch(current, @"\bvalues\b", RegexOptions.IgnoreCase)) || before == "union" || before == "all" || before == "exists"));
+                }
+                if (!boundary) continue;
+                parts.Add(current);
+                start = t == ";" ? token.Index + 1 : token.Index;
+            }
+            parts.Add(masked.Substring(start));
+            return parts.FindAll(p => p.Trim().Length > 0);
         }
 
         public static bool IsBackupOrRestore(string sql)

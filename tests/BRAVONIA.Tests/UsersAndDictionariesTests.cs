@@ -17,6 +17,14 @@ public class RewritingTests
         Assert.Equal("insert into t values(1);\nselect LAST_INSERT_ID();\n", TSql.Rewrite("insert into t values(1);select @@IDENTITY"));
         Assert.Equal("select DATE_FORMAT(d,'%Y-%m-%d'), DATE_FORMAT(e,'%Y/%m/%d') from t;\n", TSql.Rewrite("select convert(varchar(100),d,23), CONVERT(varchar,e,111) from t"));
         Assert.Equal("select 'getdate() ; isnull(' from t;\n", TSql.Rewrite("select 'getdate() ; isnull(' from t"));
+        Assert.Equal("SELECT a FROM m;\nSELECT b FROM p;\n", TSql.Rewrite("SELECT a FROM m SELECT b FROM p"));
+        Assert.Equal("insert into t (a) select b from u;\n", TSql.Rewrite("insert into t (a) select b from u"));
+        Assert.Equal("select DATEDIFF(NOW(), d), ((YEAR(NOW())*12+MONTH(NOW()))-(YEAR(o)*12+MONTH(o))) from t;\n",
+            TSql.Rewrite("select datediff(day,d,getdate()), datediff(month,o,getdate()) from t"));
+        Assert.Equal("select a from t order by a LIMIT 1;\n", TSql.Rewrite("select top 1 a from t order by a"));
+        Assert.Equal("select 1 where n like CONCAT('%',CONVERT(0x61006200 USING utf16le),'%');\n", TSql.Rewrite("select 1 where n like '%'+cast(0x61006200 as nvarchar(4000))+'%'"));
+        Assert.Equal("insert into t values ('2026-12-05 16:30:00');\n", TSql.Rewrite("insert into t values ('12/5/2026 4:30:00 PM')"));
+        Assert.Equal("CALL p_page_split('select IFNULL(a,''x'') from t',1,10);\n", TSql.Rewrite("exec p_page_split 'select isnull(a,''x'') from t','1','10'".Replace("'1','10'", "1,10")));
     }
 }
 
