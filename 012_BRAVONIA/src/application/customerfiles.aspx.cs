@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Data.SqlClient;
 using System.Web;
 using System.Web.Security;
 using System.Web.UI;
@@ -168,6 +169,68 @@ private void getdictionary()
             {
                 int i = new DBUnitity.DBConn().Delete("update Custom set custom_delete = '-1' where custom_id='" + SqlText(strcustid) + "'");
                 Response.Write("{result :\"1\",returnval :\"删除成功\"}");
+            }
+            catch (Exception ex)
+            {
+                Response.Write("{result :\"-1\",returnval :\"" + ex.Message.ToString() + "\"}");
+            }
+        }
+
+        private void modiCustomer(string strcustid, string strcustno, string strcustname, string strcity, string strcontactor, string strmoblie, string strtele, string strfax, string straddress, string strbusaddress, string strmailaddress, string strmaxordernum)
+        {
+            try
+            {
+                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                // The same duplicate checks as saveCustomer, among the other customers.
+                if (Convert.ToInt32(DBUnitity.SQLHelper.ExecuteSclare(conn, CommandType.Text, "select count(*) from Custom where custom_no = @no and custom_id <> @custid",
+                    new SqlParameter("@no", strcustno), new SqlParameter("@custid", strcustid))) > 0)
+                {
+                    Response.Write("{result :\"-1\",returnval :\"客户编号不能重复\"}");
+                    return;
+                }
+                if (Convert.ToInt32(DBUnitity.SQLHelper.ExecuteSclare(conn, CommandType.Text, "select count(*) from Custom where custom_name = @name and custom_id <> @custid",
+                    new SqlParameter("@name", strcustname), new SqlParameter("@custid", strcustid))) > 0)
+                {
+                    Response.Write("{result :\"-1\",returnval :\"客户姓名不能重复\"}");
+                    return;
+                }
+                DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text, "update Custom set custom_no = @no, custom_name = @name, custom_city = @city, custom_contactor = @contactor, "
+                    + "custom_moblie = @moblie, custom_tele = @tele, custom_fax = @fax, custom_address = @address, custom_busaddress = @busaddress, "
+                    + "custom_mailaddress = @mailaddress, max_ordernum = @maxordernum where custom_id = @custid",
+                    new SqlParameter("@no", strcustno), new SqlParameter("@name", strcustname), new SqlParameter("@city", strcity),
+                    new SqlParameter("@contactor", strcontactor), new SqlParameter("@moblie", strmoblie), new SqlParameter("@tele", strtele),
+                    new SqlParameter("@fax", strfax), new SqlParameter("@address", straddress), new SqlParameter("@busaddress", strbusaddress),
+                    new SqlParameter("@mailaddress", strmailaddress), new SqlParameter("@maxordernum", strmaxordernum.Length == 0 ? "0" : strmaxordernum),
+                    new SqlParameter("@custid", strcustid));
+                Response.Write("{result :\"1\",returnval :\"修改成功\"}");
+            }
+            catch (Exception ex)
+            {
+                Response.Write("{result :\"-1\",returnval :\"" + ex.Message.ToString() + "\"}");
+            }
+        }
+
+        /// <summary>
+        /// Moves a customer from one manager to another; with flag "1" its arrears records move too.
+        /// </summary>
+        private void transferaccounts(string strcustid, string stroldmanagerid, string strnewmanagerid, string flag)
+        {
+            try
+            {
+                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                int moved = DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text, "update Custom set manager_id = @new where custom_id = @custid and manager_id = @old",
+                    new SqlParameter("@new", strnewmanagerid), new SqlParameter("@custid", strcustid), new SqlParameter("@old", stroldmanagerid));
+                if (moved == 0)
+                {
+                    Response.Write("{result :\"-1\",returnval :\"该客户不属于原业务经理\"}");
+                    return;
+                }
+                if (flag == "1")
+                {
+                    DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text, "update HistoryArrearage set manager_id = @new where custom_id = @custid and manager_id = @old",
+                        new SqlParameter("@new", strnewmanagerid), new SqlParameter("@custid", strcustid), new SqlParameter("@old", stroldmanagerid));
+                }
+                Response.Write("{result :\"1\",returnval :\"转户成功\"}");
             }
             catch (Exception ex)
             {
