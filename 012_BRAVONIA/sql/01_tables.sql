@@ -19,7 +19,7 @@ CREATE TABLE Custom (custom_id INT AUTO_INCREMENT PRIMARY KEY, custom_no VARCHAR
   custom_busaddress VARCHAR(200), custom_mailaddress VARCHAR(200), max_ordernum DECIMAL(18,2) DEFAULT 0, custom_delete INT DEFAULT 0);
 CREATE TABLE ContractType (contracttype_id INT AUTO_INCREMENT PRIMARY KEY, contracttype_name VARCHAR(50), contracttype_adduser INT, contracttype_describe VARCHAR(200), ContractType_delete INT DEFAULT 0);
 CREATE TABLE Restriction (restriction_id INT AUTO_INCREMENT PRIMARY KEY, bounds DECIMAL(18,2), ltpolicy VARCHAR(200), gtpolicy VARCHAR(200));
-CREATE TABLE Contract (contract_id INT AUTO_INCREMENT PRIMARY KEY, contract_no VARCHAR(50), custom_id INT, tip_date INT, contract_validate DATETIME, contracttype_id INT,
+CREATE TABLE Contract (contract_id INT AUTO_INCREMENT PRIMARY KEY, contract_no VARCHAR(50), custom_id INT, tip_date VARCHAR(20), contract_validate DATETIME, contracttype_id INT,
   haveContract INT, contract_text TEXT, contract_date DATETIME, restriction_id INT, maxmoney DECIMAL(18,2), isactive INT DEFAULT 1);
 CREATE TABLE Orderlist (order_id INT AUTO_INCREMENT PRIMARY KEY, custom_id INT, manager_id INT, order_valid INT DEFAULT 0, order_kp VARCHAR(50), order_proval INT DEFAULT 0,
   user_id INT, order_date DATETIME, receive_date DATETIME, submit_date DATETIME, order_visual INT DEFAULT 0, order_delivery INT DEFAULT 0, order_task INT DEFAULT 0, order_produce INT DEFAULT 0);

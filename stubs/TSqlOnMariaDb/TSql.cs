@@ -51,8 +51,8 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, @"\bisnull\s*\(", "IFNULL(", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, @"@@identity|\bscope_identity\s*\(\s*\)", "LAST_INSERT_ID()", RegexOptions.IgnoreCase);
             // cast(0x… as nvarchar(n)) holds UTF-16 text; '…'+x+'…' joins strings.
-            code = Regex.Replace(code, @"\bcast\s*\(\s*(0x[0-9a-f]+)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT($1 USING utf16le)", RegexOptions.IgnoreCase);
-            code = Regex.Replace(code, "(\u0001\\d+\u0001)\\s*\\+\\s*(CONVERT\\(0x[0-9a-fA-F]+ USING utf16le\\))\\s*\\+\\s*(\u0001\\d+\u0001)", "CONCAT($1,$2,$3)");
+            code = Regex.Replace(code, @"\bcast\s*\(\s*(0x[0-9a-f]+)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT(CONVERT($1 USING utf16le) USING utf8mb4)", RegexOptions.IgnoreCase);
+            code = Regex.Replace(code, "(\u0001\\d+\u0001)\\s*\\+\\s*(CONVERT\\(CONVERT\\(0x[0-9a-fA-F]+ USING utf16le\\) USING utf8mb4\\))\\s*\\+\\s*(\u0001\\d+\u0001)", "CONCAT($1,$2,$3)");
             code = Regex.Replace(code, @"\btop\s+(\d+)\s+(.*)$", "$2 LIMIT $1", RegexOptions.IgnoreCase | RegexOptions.Singleline);
             code = Function(code, "convert", a => a.Count == 3 && Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) && DateStyles.ContainsKey(a[2])
                 ? "DATE_FORMAT(" + a[1] + ",'" + DateStyles[a[2]] + "')" : null);

@@ -244,18 +244,26 @@ namespace BRAVONIA.application
         //Excel转DataSet
         public DataSet ExcelToDS(string Path, string sqlexcel)
         {
-            string connstr = "Provider=Microsoft.Jet.OLEDB.4.0;" +
-                             "Data Source=" + Path + ";" +
-                             "Extended Properties=Excel 8.0;";
-            OleDbConnection conn = new OleDbConnection(connstr);
-            conn.Open();
-            OleDbDataAdapter myCommand = null;
-            DataSet ds = null;
-            //由sqlexcel读取表的内容
-            myCommand = new OleDbDataAdapter(sqlexcel, connstr);
-            ds = new DataSet();
-            myCommand.Fill(ds, "table1");
-            conn.Close();
+            // The workbook's first sheet (the [sheet1$] the queries name), its first row as the column names,
+            // read with ExcelDataReader: .xls and .xlsx alike.
+            DataSet ds = new DataSet();
+            DataTable table = ds.Tables.Add("table1");
+            using (FileStream stream = File.Open(Path, FileMode.Open, FileAccess.Read))
+            using (ExcelDataReader.IExcelDataReader reader = ExcelDataReader.ExcelReaderFactory.CreateReader(stream))
+            {
+                while (reader.Read())
+                {
+                    object[] values = new object[reader.FieldCount];
+                    for (int i = 0; i < values.Length; i++) values[i] = reader.GetValue(i);
+                    if (table.Columns.Count == 0)
+                    {
+                        foreach (object name in values) table.Columns.Add(Convert.ToString(name));
+                        continue;
+                    }
+                    if (Array.TrueForAll(values, v => v == null || Convert.ToString(v).Trim() == "")) continue;
+                    table.Rows.Add(values.Take(table.Columns.Count).Select(v => v ?? DBNull.Value).ToArray());
+                }
+            }
             return ds;
         }
 
