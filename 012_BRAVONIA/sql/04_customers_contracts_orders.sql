@@ -1,5 +1,6 @@
 -- Views and procedures of the customer, contract, reminder and order pages.
--- A customer's arrears are its HistoryArrearage amounts (opening arrears and approved deliveries) less its payments.
+-- HistoryArrearage keeps each customer's running arrears: every record (opening arrears, an approved
+-- delivery note, a payment) holds in arrearage_money the arrears after it, in weight and balance what it adds.
 CREATE VIEW v_customerinfo AS
   SELECT c.custom_id, c.custom_no, c.custom_name, p.f_id AS f_Pid, p.f_name AS f_Pname, c.custom_city, ci.f_name AS f_Cname,
          c.custom_moblie, c.custom_tele, c.custom_fax, c.custom_contactor, c.custom_address, c.custom_busaddress, c.custom_mailaddress,
@@ -10,8 +11,7 @@ CREATE VIEW v_customerinfo AS
 
 CREATE VIEW v_arrearage AS
   SELECT c.custom_id,
-         IFNULL((SELECT SUM(h.arrearage_money) FROM HistoryArrearage h WHERE h.custom_id = c.custom_id), 0)
-         - IFNULL((SELECT SUM(p.payment_money) FROM PayMent p WHERE p.custom_id = c.custom_id), 0) AS arrearage_money,
+         IFNULL((SELECT h.arrearage_money FROM HistoryArrearage h WHERE h.custom_id = c.custom_id ORDER BY h.recorddate DESC, h.arrearage_id DESC LIMIT 1), 0) AS arrearage_money,
          (SELECT MAX(h.recorddate) FROM HistoryArrearage h WHERE h.custom_id = c.custom_id) AS lastdate
   FROM Custom c;
 
@@ -27,16 +27,23 @@ CREATE VIEW v_tipdatedata AS
 
 CREATE VIEW v_orderinfo AS
   SELECT o.order_id, d.orderdetail_id, o.receive_date, c.custom_no, c.custom_name, c.custom_id, o.order_kp, p.product_name,
-         d.product_color, d.product_size, d.product_weight, d.product_uses, d.submitdate, d.product_saleprice, o.order_valid
+         d.product_color, d.product_size, d.product_weight, d.product_uses, IFNULL(d.submitdate, o.submit_date) AS submitdate, d.product_saleprice, o.order_valid
   FROM Orderlist o JOIN OrderDetail d ON d.orderlist_id = o.order_id JOIN Custom c ON c.custom_id = o.custom_id
        LEFT JOIN Product p ON p.product_id = d.product_id
   WHERE o.order_visual = 0;
 
 DELIMITER //
--- The paged query: an empty table of its columns, the page of rows, and the count of all rows.
+-- The paged query: an empty table of its columns, the page of rows, and the count of all rows. A paged
+-- report procedure (CALL …) leaves its rows in the temporary table page_split_result instead.
 CREATE PROCEDURE p_page_split(IN psql LONGTEXT, IN ppage INT, IN prows INT)
 BEGIN
   DECLARE q LONGTEXT DEFAULT TRIM(TRAILING ';' FROM TRIM(TRAILING '\n' FROM TRIM(psql)));
+  IF UPPER(LEFT(q, 5)) = 'CALL ' THEN
+    SET @page_split_capture = 1, @q = q;
+    PREPARE s FROM @q; EXECUTE s; DEALLOCATE PREPARE s;
+    SET @page_split_capture = 0;
+    SET q = 'SELECT * FROM page_split_result';
+  END IF;
   SET @q = CONCAT(q, ' LIMIT 0');
   PREPARE s FROM @q; EXECUTE s; DEALLOCATE PREPARE s;
   SET @q = CONCAT(q, ' LIMIT ', GREATEST(ppage - 1, 0) * prows, ', ', prows);
@@ -56,7 +63,7 @@ BEGIN
   VALUES (pno, pname, pmanager, pcity, plevel, paddress, pmobile, ptele, pfax, pcontactor, pbusaddress, pmailaddress, IF(pmaxordernum = '', 0, pmaxordernum));
   SET newid = LAST_INSERT_ID();
   INSERT INTO HistoryArrearage (custom_id, manager_id, arrearage_money, recorddate, weight, balance)
-  VALUES (newid, pmanager, IF(parrearage = '', 0, parrearage), NOW(), 0, 0);
+  VALUES (newid, pmanager, IF(parrearage = '', 0, parrearage), CURDATE(), 0, 0);
   SELECT newid;
 END //
 

@@ -54,11 +54,14 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, @"\bcast\s*\(\s*(0x[0-9a-f]+)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT(CONVERT($1 USING utf16le) USING utf8mb4)", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, "(\u0001\\d+\u0001)\\s*\\+\\s*(CONVERT\\(CONVERT\\(0x[0-9a-fA-F]+ USING utf16le\\) USING utf8mb4\\))\\s*\\+\\s*(\u0001\\d+\u0001)", "CONCAT($1,$2,$3)");
             code = Regex.Replace(code, @"\btop\s+(\d+)\s+(.*)$", "$2 LIMIT $1", RegexOptions.IgnoreCase | RegexOptions.Singleline);
-            code = Function(code, "convert", a => a.Count == 3 && Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) && DateStyles.ContainsKey(a[2])
-                ? "DATE_FORMAT(" + a[1] + ",'" + DateStyles[a[2]] + "')" : null);
-            code = Function(code, "datediff", a => a.Count != 3 ? null : DateDiff(a[0].ToLowerInvariant(), a[1], a[2]));
+            // MariaDB takes a function's name only right before its '('.
+            code = Regex.Replace(code, @"\b(sum|min|max|count|avg|year|month|day|convert|cast|replace|isnull|IFNULL|datediff|dateadd)\s+\(", "$1(", RegexOptions.IgnoreCase);
+            code = Function(code, "convert", a => a.Count != 3 || !Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) ? null
+                : DateStyles.ContainsKey(a[2]) ? "DATE_FORMAT(" + a[1] + ",'" + DateStyles[a[2]] + "')" : "CAST(" + a[1] + " AS CHAR)");
+            // The date 0 is 1900-01-01; milliseconds become microseconds.
+            code = Function(code, "datediff", a => a.Count != 3 ? null : DateDiff(a[0].ToLowerInvariant(), Day0(a[1]), Day0(a[2])));
             code = Function(code, "dateadd", a => a.Count != 3 || !Units.ContainsKey(a[0].ToLowerInvariant()) ? null
-                : "DATE_ADD(" + a[2] + ", INTERVAL (" + a[1] + ") " + Units[a[0].ToLowerInvariant()] + ")");
+                : "DATE_ADD(" + Day0(a[2]) + ", INTERVAL (" + a[1] + ")" + (a[0].ToLowerInvariant() == "ms" ? "*1000" : "") + " " + Units[a[0].ToLowerInvariant()] + ")");
             return code;
         }
 
@@ -69,6 +72,8 @@ namespace TSqlOnMariaDb
             { "d", "DAY" }, { "dd", "DAY" }, { "day", "DAY" }, { "m", "MONTH" }, { "mm", "MONTH" }, { "month", "MONTH" },
             { "yy", "YEAR" }, { "yyyy", "YEAR" }, { "year", "YEAR" }, { "ms", "MICROSECOND" }
         };
+
+        private static string Day0(string date) { return date.Trim() == "0" ? "DATE('1900-01-01')" : date; }
 
         /// <summary>datediff counts the boundaries crossed between a and b, as T-SQL does.</summary>
         private static string DateDiff(string unit, string a, string b)

@@ -3,6 +3,7 @@ using System.Web.UI;
 using System; using DBUnitity;
 
 using System.Data;
+using System.Data.SqlClient;
 using System.Resources;
 using System.Text.RegularExpressions;
 namespace BRAVONIA.application
@@ -506,6 +507,93 @@ namespace BRAVONIA.application
                 Response.Write("{result :\"-1\",returnval :\"" + err.Message.ToString() + "\"}");
             }
             
+        }
+
+        /// <summary>
+        /// A new delivery note (unapproved) of a customer with its lines; deliverlist holds one line a
+        /// "orderdetail_id/weight/number/workshop", the lines separated by ",".
+        /// </summary>
+        private void saveDeliverList(string deliverno, string customerid, string deliverdate, string delivertype, string deliverlist)
+        {
+            try
+            {
+                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                object id = DBUnitity.SQLHelper.ExecuteSclare(conn, CommandType.Text,
+                    "insert into DeliverList (deliver_no, custom_id, deliver_date, delivertype_id, manager_id, deliver_proval) "
+                    + "select @no, custom_id, @date, @type, manager_id, 0 from Custom where custom_id = @custid; select @@IDENTITY",
+                    new SqlParameter("@no", deliverno), new SqlParameter("@date", Convert.ToDateTime(deliverdate)),
+                    new SqlParameter("@type", delivertype), new SqlParameter("@custid", customerid));
+                AddDeliverLines(id.ToString(), deliverlist);
+                Response.Write("{result :\"1\",returnval :\"" + id + "\"}");
+            }
+            catch (Exception err)
+            {
+                Response.Write("{result :\"-1\",returnval :\"" + err.Message.ToString() + "\"}");
+            }
+        }
+
+        private static void AddDeliverLines(string deliverid, string lines)
+        {
+            foreach (string line in lines.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                string[] f = line.Split('/');
+                DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text,
+                    "insert into DeliverDetail (deliver_id, orderdetail_id, deliver_weight, deliver_num, deliver_workshop) values (@id, @detail, @weight, @num, @workshop)",
+                    new SqlParameter("@id", deliverid), new SqlParameter("@detail", f[0]), new SqlParameter("@weight", f[1]),
+                    new SqlParameter("@num", f[2]), new SqlParameter("@workshop", f[3]));
+            }
+        }
+
+        /// <summary>
+        /// Edits a delivery note: its head, added lines (as for saveDeliverList), changed lines
+        /// ("deliverdetail_id/weight/number/workshop") and deleted lines (ids). With deliverproval "1" the note is
+        /// approved and the customer's arrears record written: subcount the weight, submoney the money, and the
+        /// running arrears after it.
+        /// </summary>
+        private void modiDeliverList(string deliverid, string deliverno, string customerid, string deliverdate, string delivertype, string deliverproval,
+            string addlist, string modilist, string dellist, string managerid, string subcount, string submoney)
+        {
+            try
+            {
+                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text,
+                    "update DeliverList set deliver_no = @no, custom_id = @custid, deliver_date = @date, delivertype_id = @type where deliver_id = @id",
+                    new SqlParameter("@no", deliverno), new SqlParameter("@custid", customerid), new SqlParameter("@date", Convert.ToDateTime(deliverdate)),
+                    new SqlParameter("@type", delivertype), new SqlParameter("@id", deliverid));
+                AddDeliverLines(deliverid, addlist);
+                foreach (string line in modilist.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+                {
+                    string[] f = line.Split('/');
+                    DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text,
+                        "update DeliverDetail set deliver_weight = @weight, deliver_num = @num, deliver_workshop = @workshop where deliverdetail_id = @detail and deliver_id = @id",
+                        new SqlParameter("@weight", f[1]), new SqlParameter("@num", f[2]), new SqlParameter("@workshop", f[3]),
+                        new SqlParameter("@detail", f[0]), new SqlParameter("@id", deliverid));
+                }
+                foreach (string detail in dellist.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+                {
+                    DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text, "delete from DeliverDetail where deliverdetail_id = @detail and deliver_id = @id",
+                        new SqlParameter("@detail", detail), new SqlParameter("@id", deliverid));
+                }
+                if (deliverproval == "1")
+                {
+                    int approved = DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text,
+                        "update DeliverList set deliver_proval = 1 where deliver_id = @id and deliver_proval = 0", new SqlParameter("@id", deliverid));
+                    if (approved > 0)
+                    {
+                        // arrearage_money is the customer's running arrears: the last record's plus this note's money.
+                        DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text,
+                            "insert into HistoryArrearage (custom_id, manager_id, arrearage_money, recorddate, weight, balance) select @custid, @manager, "
+                            + "isnull((select arrearage_money from HistoryArrearage where arrearage_id = (select max(arrearage_id) from HistoryArrearage where custom_id = @custid)), 0) + @money, @date, @weight, @money",
+                            new SqlParameter("@custid", customerid), new SqlParameter("@manager", managerid), new SqlParameter("@money", submoney),
+                            new SqlParameter("@date", Convert.ToDateTime(deliverdate)), new SqlParameter("@weight", subcount));
+                    }
+                }
+                Response.Write("{result :\"1\",returnval :\"保存成功\"}");
+            }
+            catch (Exception err)
+            {
+                Response.Write("{result :\"-1\",returnval :\"" + err.Message.ToString() + "\"}");
+            }
         }
     }
 }
