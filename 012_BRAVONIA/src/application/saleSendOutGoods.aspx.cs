@@ -122,7 +122,7 @@ namespace BRAVONIA.application
                 }
                 DateTime dt = Convert.ToDateTime(edit_enddate);
                 dt = dt.AddDays(1);
-                edit_enddate = dt.ToString();
+                edit_enddate = dt.ToString("yyyy-MM-dd");
                 where = where + " produce_date<'" + edit_enddate + "'";
             }
             DataRow[] drs = gettable().Select(where);
