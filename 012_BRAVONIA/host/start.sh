@@ -28,5 +28,5 @@ fi
 if [ ! -s /tmp/bravonia-nginx.pid ] || ! kill -0 "$(cat /tmp/bravonia-nginx.pid)" 2>/dev/null; then
   nginx -p "$here" -c nginx.conf
 fi
-for i in $(seq 1 60); do curl -s -o /dev/null http://127.0.0.1:8090/view_index_main.aspx && break; sleep 1; done
+for i in $(seq 1 60); do curl -sf -o /dev/null http://127.0.0.1:8090/view_index_main.aspx && break; sleep 1; done
 echo "BRAVONIA on http://127.0.0.1:8090/"

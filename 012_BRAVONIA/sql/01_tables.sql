@@ -4,7 +4,7 @@ SET NAMES utf8mb4;
 CREATE TABLE userinfo (user_id INT AUTO_INCREMENT PRIMARY KEY, username VARCHAR(50), password VARCHAR(50), userpower INT DEFAULT 0, user_delete INT DEFAULT 0);
 CREATE TABLE module (module_id INT PRIMARY KEY, module_name VARCHAR(50), module_order INT);
 CREATE TABLE power (user_id INT, module_id INT, PRIMARY KEY (user_id, module_id));
-CREATE TABLE backupinfo (backupinfo_id INT AUTO_INCREMENT PRIMARY KEY, backupdate DATETIME, backuptype INT, user_id INT, remark VARCHAR(200));
+CREATE TABLE backupinfo (backupinfo_id INT AUTO_INCREMENT PRIMARY KEY, backupdate DATETIME, backuptype VARCHAR(10), user_id INT, remark VARCHAR(200));
 CREATE TABLE Province (f_id INT AUTO_INCREMENT PRIMARY KEY, f_name VARCHAR(50), f_delete INT DEFAULT 0);
 CREATE TABLE City (f_id INT AUTO_INCREMENT PRIMARY KEY, f_name VARCHAR(50), f_provinceid INT, f_delete INT DEFAULT 0);
 CREATE TABLE Level (f_id INT AUTO_INCREMENT PRIMARY KEY, f_name VARCHAR(50), f_money DECIMAL(18,2), f_weight DECIMAL(18,2), f_delete INT DEFAULT 0);
@@ -36,5 +36,5 @@ CREATE TABLE HistoryArrearage (arrearage_id INT AUTO_INCREMENT PRIMARY KEY, cust
 CREATE TABLE Returnlist (list_id INT AUTO_INCREMENT PRIMARY KEY, custom_id INT, list_date DATETIME, list_visual INT DEFAULT 0, return_kp VARCHAR(50));
 CREATE TABLE ReturnDetail (detail_id INT AUTO_INCREMENT PRIMARY KEY, returnlist_id INT, product_id INT, product_color VARCHAR(50), product_size VARCHAR(50), product_weight DECIMAL(18,2), product_price DECIMAL(18,2));
 CREATE TABLE CompanyPlan (companyplan_id INT AUTO_INCREMENT PRIMARY KEY, product_id INT, companyplan_num DECIMAL(18,2), companyplan_year DATETIME, companyplan_date DATETIME);
-CREATE TABLE PersonPlan (id INT AUTO_INCREMENT PRIMARY KEY, product_id INT, manager_id INT, personplan_num DECIMAL(18,2), personplan_month INT, perlsonplan_date DATETIME);
-CREATE TABLE PersonallPlan (id INT AUTO_INCREMENT PRIMARY KEY, manager_id INT, product_id INT, personallplan_num DECIMAL(18,2), personallplan_month INT, personallplan_date DATETIME);
+CREATE TABLE PersonPlan (id INT AUTO_INCREMENT PRIMARY KEY, product_id INT, manager_id INT, personplan_num DECIMAL(18,2), personplan_month DATETIME, perlsonplan_date DATETIME);
+CREATE TABLE PersonallPlan (id INT AUTO_INCREMENT PRIMARY KEY, manager_id INT, product_id INT, personallplan_num DECIMAL(18,2), personallplan_month DATETIME, personallplan_date DATETIME);

@@ -45,6 +45,9 @@ namespace TSqlOnMariaDb
 
         private static string Code(string code)
         {
+            // The sessions on a database, the caller's own last.
+            code = Regex.Replace(code, "^select\\s+spid\\s+from\\s+master\\.\\.sysprocesses\\s+where\\s+dbid\\s*=\\s*db_id\\s*\\(\\s*(\u0001\\d+\u0001)\\s*\\)\\s*$",
+                "SELECT ID AS spid FROM information_schema.PROCESSLIST WHERE DB = $1 ORDER BY ID = CONNECTION_ID(), ID", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, @"\[(\w+)\]", "`$1`");
             code = Regex.Replace(code, @"\bdbo\.", "", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, @"\bgetdate\s*\(\s*\)", "NOW()", RegexOptions.IgnoreCase);
@@ -52,18 +55,28 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, @"@@identity|\bscope_identity\s*\(\s*\)", "LAST_INSERT_ID()", RegexOptions.IgnoreCase);
             // cast(0x… as nvarchar(n)) holds UTF-16 text; '…'+x+'…' joins strings.
             code = Regex.Replace(code, @"\bcast\s*\(\s*(0x[0-9a-f]+)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT(CONVERT($1 USING utf16le) USING utf8mb4)", RegexOptions.IgnoreCase);
-            code = Regex.Replace(code, "(\u0001\\d+\u0001)\\s*\\+\\s*(CONVERT\\(CONVERT\\(0x[0-9a-fA-F]+ USING utf16le\\) USING utf8mb4\\))\\s*\\+\\s*(\u0001\\d+\u0001)", "CONCAT($1,$2,$3)");
             code = Regex.Replace(code, @"\btop\s+(\d+)\s+(.*)$", "$2 LIMIT $1", RegexOptions.IgnoreCase | RegexOptions.Singleline);
             // MariaDB takes a function's name only right before its '('.
             code = Regex.Replace(code, @"\b(sum|min|max|count|avg|year|month|day|convert|cast|replace|isnull|IFNULL|datediff|dateadd)\s+\(", "$1(", RegexOptions.IgnoreCase);
-            code = Function(code, "convert", a => a.Count != 3 || !Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) ? null
-                : DateStyles.ContainsKey(a[2]) ? "DATE_FORMAT(" + a[1] + ",'" + DateStyles[a[2]] + "')" : "CAST(" + a[1] + " AS CHAR)");
+            code = Function(code, "convert", a => a.Count < 2 || a.Count > 3 || !Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) ? null
+                : a.Count == 3 && DateStyles.ContainsKey(a[2]) ? "DATE_FORMAT(" + a[1] + ",'" + DateStyles[a[2]] + "')"
+                : "CAST(" + a[1] + " AS CHAR" + Regex.Match(a[0], @"\(\s*\d+\s*\)").Value + ")");
+            // '…'+x+… joins strings: where a chain of + holds a literal or text, it becomes CONCAT.
+            code = Regex.Replace(code, Operand + @"(?:\s*\+\s*" + Operand + ")+", m =>
+            {
+                var operands = Regex.Matches(m.Value, Operand).Cast<Match>().Select(o => o.Value).ToList();
+                return operands.Any(o => Regex.IsMatch(o, @"^(\u0001\d+\u0001|CAST\(.*\bAS CHAR(\(\d+\))?\)|DATE_FORMAT\(.*|CONVERT\(CONVERT\(0x.*)$", RegexOptions.Singleline))
+                    ? "CONCAT(" + string.Join(",", operands) + ")" : m.Value;
+            });
             // The date 0 is 1900-01-01; milliseconds become microseconds.
             code = Function(code, "datediff", a => a.Count != 3 ? null : DateDiff(a[0].ToLowerInvariant(), Day0(a[1]), Day0(a[2])));
             code = Function(code, "dateadd", a => a.Count != 3 || !Units.ContainsKey(a[0].ToLowerInvariant()) ? null
                 : "DATE_ADD(" + Day0(a[2]) + ", INTERVAL (" + a[1] + ")" + (a[0].ToLowerInvariant() == "ms" ? "*1000" : "") + " " + Units[a[0].ToLowerInvariant()] + ")");
             return code;
         }
+
+        /// <summary>A literal, a name, or a call with its balanced parentheses.</summary>
+        private const string Operand = @"(?:\u0001\d+\u0001|[\w.`]+(?:\s*\((?>[^()]+|\((?<d>)|\)(?<-d>))*(?(d)(?!))\))?)";
 
         private static readonly Dictionary<string, string> DateStyles = new Dictionary<string, string> { { "23", "%Y-%m-%d" }, { "111", "%Y/%m/%d" }, { "120", "%Y-%m-%d %H:%i:%s" } };
 
@@ -173,6 +186,13 @@ namespace TSqlOnMariaDb
             return Regex.IsMatch(sql ?? "", @"^\s*(backup|restore)\s+database\b", RegexOptions.IgnoreCase);
         }
 
+        /// <summary>The batch's statements, as written.</summary>
+        public static List<string> Split(string sql)
+        {
+            var literals = new List<string>();
+            return Statements(Mask(sql, literals)).Select(s => Regex.Replace(s, "\u0001(\\d+)\u0001", m => literals[int.Parse(m.Groups[1].Value)])).ToList();
+        }
+
         /// <summary>
         /// BACKUP DATABASE name TO DISK='file' with mariadb-dump, RESTORE DATABASE name FROM DISK='file' by
         /// loading that file with mariadb.
@@ -181,7 +201,7 @@ namespace TSqlOnMariaDb
         {
             Match m = Regex.Match(sql, @"^\s*(backup|restore)\s+database\s+\[?(\w+)\]?\s+(?:to|from)\s+disk\s*=\s*N?'([^']+)'", RegexOptions.IgnoreCase);
             if (!m.Success) throw new NotSupportedException("Not understood: " + sql);
-            var cs = new MySqlConnectionStringBuilder(connection.ConnectionString);
+            var cs = new MySqlConnectionStringBuilder(connection.Given);
             string args = string.Format("--host={0} --port={1} --user={2} --password={3} ", cs.Server, cs.Port, cs.UserID, cs.Password);
             bool backup = m.Groups[1].Value.ToLowerInvariant() == "backup";
             var psi = new ProcessStartInfo(backup ? "mariadb-dump" : "mariadb", args + (backup ? "--routines " : "") + m.Groups[2].Value)

@@ -5,6 +5,8 @@
 using System;
 using System.Data;
 using System.Data.Common;
+using System.Linq;
+using System.Text.RegularExpressions;
 using MySqlConnector;
 
 namespace TSqlOnMariaDb
@@ -23,11 +25,13 @@ namespace TSqlOnMariaDb
     public sealed class TSqlConnection : DbConnection
     {
         internal readonly MySqlConnection Inner = new MySqlConnection();
+        /// <summary>The connection string as given (once open, Inner's leaves out the password).</summary>
+        internal string Given;
 
         public override string ConnectionString
         {
             get { return Inner.ConnectionString; }
-            set { Inner.ConnectionString = value; }
+            set { Inner.ConnectionString = Given = value; }
         }
         public override string Database { get { return Inner.Database; } }
         public override string DataSource { get { return Inner.DataSource; } }
@@ -49,7 +53,7 @@ namespace TSqlOnMariaDb
 
         public override string CommandText { get; set; }
         public override int CommandTimeout { get { return inner.CommandTimeout; } set { inner.CommandTimeout = value; } }
-        public override CommandType CommandType { get; set; }
+        public override CommandType CommandType { get; set; } = CommandType.Text;
         public override bool DesignTimeVisible { get; set; }
         public override UpdateRowSource UpdatedRowSource { get { return inner.UpdatedRowSource; } set { inner.UpdatedRowSource = value; } }
         protected override DbConnection DbConnection
@@ -75,7 +79,22 @@ namespace TSqlOnMariaDb
             return inner;
         }
 
-        public override int ExecuteNonQuery() { return TSql.IsBackupOrRestore(CommandText) ? TSql.BackupOrRestore(CommandText, connection) : Ready().ExecuteNonQuery(); }
+        /// <summary>
+        /// A batch holding BACKUP or RESTORE runs statement by statement; "use master" (SQL Server's own
+        /// database, which MariaDB hasn't) is passed over.
+        /// </summary>
+        public override int ExecuteNonQuery()
+        {
+            if (!TSql.Split(CommandText).Any(TSql.IsBackupOrRestore)) return Ready().ExecuteNonQuery();
+            int rows = 0;
+            foreach (string statement in TSql.Split(CommandText))
+            {
+                if (TSql.IsBackupOrRestore(statement)) rows += TSql.BackupOrRestore(statement, connection);
+                else if (!Regex.IsMatch(statement, @"^\s*use\s+master\s*$", RegexOptions.IgnoreCase))
+                    rows += new TSqlCommand { Connection = connection, CommandText = statement, Transaction = Transaction }.ExecuteNonQuery();
+            }
+            return rows;
+        }
         public override object ExecuteScalar() { return Ready().ExecuteScalar(); }
         protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior) { return Ready().ExecuteReader(behavior); }
     }

@@ -23,6 +23,8 @@ public class RewritingTests
             TSql.Rewrite("select datediff(day,d,getdate()), datediff(month,o,getdate()) from t"));
         Assert.Equal("select a from t order by a LIMIT 1;\n", TSql.Rewrite("select top 1 a from t order by a"));
         Assert.Equal("select 1 where n like CONCAT('%',CONVERT(CONVERT(0x61006200 USING utf16le) USING utf8mb4),'%');\n", TSql.Rewrite("select 1 where n like '%'+cast(0x61006200 as nvarchar(4000))+'%'"));
+        Assert.Equal("select a from t where d=CONCAT(CAST(Year(NOW()) AS CHAR(4)),'-',CAST(Month(NOW()) AS CHAR(2))) and (YEAR(NOW())*12+MONTH(NOW()))>IFNULL(b,'0')+1;\n",
+            TSql.Rewrite("select a from t where d=convert(varchar(4),Year(getdate()))+'-'+convert(varchar(2),Month(getdate())) and (YEAR(getdate())*12+MONTH(getdate()))>isnull(b,'0')+1"));
         Assert.Equal("insert into t values ('2026-12-05 16:30:00');\n", TSql.Rewrite("insert into t values ('12/5/2026 4:30:00 PM')"));
         Assert.Equal("CALL p_page_split('select IFNULL(a,''x'') from t',1,10);\n", TSql.Rewrite("exec p_page_split 'select isnull(a,''x'') from t','1','10'".Replace("'1','10'", "1,10")));
     }

@@ -37,7 +37,7 @@ namespace DBUnitity
             return command;
         }
 
-        private static DbConnection Open(string conn)
+        public static DbConnection Open(string conn)
         {
             DbConnection connection = Factory.CreateConnection();
             connection.ConnectionString = conn;
@@ -45,13 +45,13 @@ namespace DBUnitity
             return connection;
         }
 
-        public static DataSet Query(string conn, string sql)
+        public static DataSet Query(string conn, string sql, params SqlParameter[] parameters)
         {
             DataSet ds = new DataSet();
             using (DbConnection connection = Open(conn))
             using (DbDataAdapter adapter = Factory.CreateDataAdapter())
             {
-                adapter.SelectCommand = Command(connection, CommandType.Text, sql, null);
+                adapter.SelectCommand = Command(connection, CommandType.Text, sql, parameters);
                 adapter.Fill(ds);
             }
             return ds;

@@ -7,6 +7,7 @@ using System.Web;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Data;
+using System.Data.Common;
 using System.IO;
 
 namespace BRAVONIA.application
@@ -68,6 +69,7 @@ namespace BRAVONIA.application
         /// <param name="user">操作人</param>
         private void restoredata(string user)
         {
+            path = Server.MapPath(path);
             DateTime bakname = Convert.ToDateTime(Request.Params["bakname"].ToString());
             string bkname = bakname.ToString("yyyyMMddHHmmss");
             if ((!Directory.Exists(path)) || (!File.Exists(path + bkname + ".bak")))
@@ -81,9 +83,8 @@ namespace BRAVONIA.application
                     //先查询数据库占用信息，关闭进程
                     string sql = "select spid from master..sysprocesses where dbid=db_id( '" + dataname + "') ";
                     DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
-                    SqlConnection sqlconn = new SqlConnection(DBUnitity.SQLHelper.txtConnecttionString);
-                    sqlconn.Open();
-                    SqlCommand sqlcomm = new SqlCommand();
+                    DbConnection sqlconn = DBUnitity.SQLHelper.Open(DBUnitity.SQLHelper.txtConnecttionString);
+                    DbCommand sqlcomm = sqlconn.CreateCommand();
                     sqlcomm.CommandType = CommandType.Text;
                     sqlcomm.Connection = sqlconn;
                     if (dt.Rows.Count > 1)

@@ -9,6 +9,7 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using DBUnitity;
 using System.Xml;
+using System.Data.SqlClient;
 
 namespace BRAVONIA.application
 {
@@ -167,6 +168,67 @@ namespace BRAVONIA.application
                     }
                     xmlroot.AppendChild(xmlrow);
                 }
+            }
+            xmlDoc.AppendChild(xmlroot);
+            result = "<?xml version=\"1.0\" encoding=\"UTF-8\"?>";
+            result += xmlDoc.InnerXml;
+            return result;
+        }
+        /// <summary>
+        /// 经理某年各月各产品的销量（v_salesub、v_salesum），表格同计划
+        /// </summary>
+        private string getsalehistory(string date, string managerid)
+        {
+            string year = Convert.ToDateTime(date).Year.ToString();
+            DataSet ds = SQLHelper.Query(SQLHelper.txtConnecttionString,
+                "select product_id,deliver_weight,deliver_date from v_salesub where manager_id=@mid and deliver_date like @year" +
+                " union all select product_id,deliver_weight,deliver_date from v_salesum where manager_id=@mid and deliver_date like @year",
+                new SqlParameter("@mid", managerid), new SqlParameter("@year", year + "-%"));
+            return salegrid(ds, year);
+        }
+        /// <summary>
+        /// 公司某年各月各产品的销量
+        /// </summary>
+        private string getcsalehistory(string date)
+        {
+            string year = Convert.ToDateTime(date).Year.ToString();
+            DataSet ds = SQLHelper.Query(SQLHelper.txtConnecttionString,
+                "select product_id,sum(deliver_weight) as deliver_weight,deliver_date from v_salesub where deliver_date like @year group by product_id,deliver_date" +
+                " union all select -1,sum(deliver_weight),deliver_date from v_salesum where deliver_date like @year group by deliver_date",
+                new SqlParameter("@year", year + "-%"));
+            return salegrid(ds, year);
+        }
+        private string salegrid(DataSet ds, string year)
+        {
+            XmlDocument xmlDoc = new XmlDocument();
+            XmlElement xmlroot = xmlDoc.CreateElement("rows");
+            DataSet dsRaw = new DBUnitity.DBConn().getDataSet("select '-1' as product_id ,'总销售' as product_name union all select product_id,product_name  from product where product_delete=0 order by product_id");
+            foreach (DataRow rdr in dsRaw.Tables[0].Rows)
+            {
+                double amount = 0;
+                XmlElement xmlrow = xmlDoc.CreateElement("row");
+                xmlrow.SetAttribute("id", rdr["product_id"].ToString());
+                XmlElement xmlcellcname = xmlDoc.CreateElement("cell");
+                xmlcellcname.InnerText = rdr["product_name"].ToString();
+                xmlrow.AppendChild(xmlcellcname);
+                for (int i = 1; i < 13; i++)
+                {
+                    XmlElement xmlcell = xmlDoc.CreateElement("cell");
+                    xmlcell.InnerText = " ";
+                    foreach (DataRow row in ds.Tables[0].Rows)
+                    {
+                        if (row["deliver_date"].ToString() == year + "-" + i && row["product_id"].ToString() == rdr["product_id"].ToString())
+                        {
+                            xmlcell.InnerText = row["deliver_weight"].ToString();
+                            amount += Convert.ToDouble(row["deliver_weight"].ToString());
+                        }
+                    }
+                    xmlrow.AppendChild(xmlcell);
+                }
+                XmlElement xmlca = xmlDoc.CreateElement("cell");
+                xmlca.InnerText = amount > 0 ? Dictionary.Precision(amount.ToString()) : " ";
+                xmlrow.AppendChild(xmlca);
+                xmlroot.AppendChild(xmlrow);
             }
             xmlDoc.AppendChild(xmlroot);
             result = "<?xml version=\"1.0\" encoding=\"UTF-8\"?>";
