@@ -16,7 +16,7 @@ namespace TSqlOnMariaDb
         /// unchanged, but for dates written month/day/year, which become year-month-day. The server runs with
         /// lower_case_table_names=1, so names keep their case.
         /// </summary>
-        public static string Rewrite(string sql, TSqlConnection connection = null)
+        public static string Rewrite(string sql)
         {
             var literals = new List<string>();
             string masked = Mask(sql, literals);
@@ -65,7 +65,7 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, Operand + @"(?:\s*\+\s*" + Operand + ")+", m =>
             {
                 var operands = Regex.Matches(m.Value, Operand).Cast<Match>().Select(o => o.Value).ToList();
-                return operands.Any(o => Regex.IsMatch(o, @"^(\u0001\d+\u0001|CAST\(.*\bAS CHAR(\(\d+\))?\)|DATE_FORMAT\(.*|CONVERT\(CONVERT\(0x.*)$", RegexOptions.Singleline))
+                return operands.Any(o => Regex.IsMatch(o, @"^(\u0001\d+\u0001|CAST\(.*\bAS CHAR(\(\d+\))?\)|CONVERT\(CONVERT\(0x.*)$", RegexOptions.Singleline))
                     ? "CONCAT(" + string.Join(",", operands) + ")" : m.Value;
             });
             // The date 0 is 1900-01-01; milliseconds become microseconds.

@@ -74,7 +74,7 @@ namespace TSqlOnMariaDb
 
         private MySqlCommand Ready()
         {
-            inner.CommandText = CommandType == CommandType.StoredProcedure ? CommandText : TSql.Rewrite(CommandText, connection);
+            inner.CommandText = CommandType == CommandType.StoredProcedure ? CommandText : TSql.Rewrite(CommandText);
             inner.CommandType = CommandType;
             return inner;
         }
