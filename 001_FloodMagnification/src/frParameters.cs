@@ -80,6 +80,12 @@ namespace FloodMagnification
 
         private void frParameters_FormClosing(object sender, FormClosingEventArgs e)
         {
+            // A window manager's close reaches Mono as a plain close: hide, as WndProc does.
+            if (e.CloseReason == CloseReason.UserClosing)
+            {
+                e.Cancel = true;
+                this.Hide();
+            }
         }
 
         /// <summary>

@@ -192,8 +192,10 @@ Public Class Converter
         ' If you remove element 3, element 5 becomes element 4 and so on
         ' This creates a problem when attempting to data index'
         ' therefore the hashtable is cleared and rebuilt
+        Dim found As Boolean = _id.Contains(id)
         _id.Remove(id)
         UpdateList()
+        Return found
     End Function
     Function RemoveAt(ByVal index As Integer) As Boolean
         ' A negative index passes this check, and ArrayList.RemoveAt then throws
@@ -201,6 +203,7 @@ Public Class Converter
         If index < Me.Count Then
             _id.RemoveAt(index)
             UpdateList()
+            Return True
         Else
             Throw New IndexOutOfRangeException
         End If

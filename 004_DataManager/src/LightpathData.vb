@@ -88,8 +88,34 @@ Public Class LightpathData
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The Lightpath row takes the new values, and its Path rows are replaced by the route.
+    ''' </summary>
     Sub Update(ByVal lightpath As Lightpath)
-
+        Try
+            Connection.Open()
+            cmd.Parameters.AddWithValue("@ID", lightpath.LightpathID)
+            cmd.CommandText = "UPDATE Lightpath SET SrcNodeID = @Source, DestNodeID = @Destination, " _
+                            & "Wavelength = @Wavelength, Identifier = @Identifier WHERE LightpathID = @ID"
+            cmd.Parameters.AddWithValue("@Source", lightpath.SourceID)
+            cmd.Parameters.AddWithValue("@Destination", lightpath.DestinationID)
+            cmd.Parameters.AddWithValue("@Wavelength", lightpath.Wavelength)
+            cmd.Parameters.AddWithValue("@Identifier", lightpath.Identifier)
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Path WHERE LightpathID = @ID"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "INSERT INTO Path (LightpathID, LinkID, Fiber) VALUES (@ID, @LinkID, @Fiber)"
+            For Each Route As LightpathRoute In lightpath.Path
+                cmd.Parameters.AddWithValue("@LinkID", Route.LinkID)
+                cmd.Parameters.AddWithValue("@Fiber", Route.Fiber)
+                cmd.ExecuteNonQuery()
+                cmd.Parameters.RemoveAt("@LinkID")
+                cmd.Parameters.RemoveAt("@Fiber")
+            Next
+        Finally
+            cmd.Parameters.Clear()
+            Connection.Close()
+        End Try
     End Sub
 
     ReadOnly Property Count()

@@ -22,6 +22,10 @@ Public Class LinkData
     End Sub
 
     Sub Clear()
+        Connection.Open()
+        cmd.CommandText = "DELETE FROM Link"
+        cmd.ExecuteNonQuery()
+        Connection.Close()
     End Sub
     Sub Add(ByVal Link As LINK)
         ' Weight is always stored as 1 here; only Update writes Link.Weight.

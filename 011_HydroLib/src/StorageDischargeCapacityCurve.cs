@@ -38,14 +38,10 @@ namespace HydroLib
             int nq = dischargeCapacityCurve.ZQ.GetUpperBound(0);
             double endingZ = storageCurve.ZV[np, 0] > dischargeCapacityCurve.ZQ[nq, 0] ?
                 dischargeCapacityCurve.ZQ[nq, 0] : storageCurve.ZV[np, 0];
-            int n = 0;
             double incremental = 0.01;//对z累积每隔0.01取一个数据点。
-            // The count is found by summing 0.01 steps; rounding in the float sum can add or drop
-            // the last point.
-            for (double z = beginingZ; z <= endingZ; z += incremental)
-            {
-                n++;
-            }
+            // The count is the number of 0.01 steps in the range, rounded, plus one, so both ends
+            // are rows.
+            int n = (int)System.Math.Round((endingZ - beginingZ) / incremental) + 1;
 
             this.vq = new double[n, 2];
             for (int i = 0; i < n; i++)

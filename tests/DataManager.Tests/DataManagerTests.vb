@@ -54,6 +54,8 @@ Public Class DataManagerTests
         Assert.Equal(2, ds.Tables("BackboneLink").Rows.Count)
         db.Link.Delete(0)
         Assert.Equal(1, db.Link.Count)
+        db.Link.Clear()
+        Assert.Equal(0, db.Link.Count)
     End Sub
 
     <Fact>
@@ -83,6 +85,12 @@ Public Class DataManagerTests
         Assert.Equal(2, CInt(db.Lightpath.Count))
         Assert.Equal(6, db.Lightpath.NewID())
         Assert.Equal(2, db.GetValue("SELECT COUNT(*) FROM Path WHERE LightpathID = 4"))
+        Dim changed As New Lightpath With {.LightpathID = 4, .SourceID = 6, .DestinationID = 5, .Wavelength = 2, .Identifier = 1}
+        changed.Path.Add(New LightpathRoute With {.LinkID = 9, .Fiber = 3})
+        db.Lightpath.Update(changed)
+        Assert.Equal(6521, db.GetValue("SELECT SrcNodeID * 1000 + DestNodeID * 100 + Wavelength * 10 + Identifier FROM Lightpath WHERE LightpathID = 4"))
+        Assert.Equal(93, db.GetValue("SELECT SUM(LinkID * 10 + Fiber) FROM Path WHERE LightpathID = 4"))
+        Assert.Equal(1, db.GetValue("SELECT COUNT(*) FROM Path"))
         db.Lightpath.Delete(4)
         Assert.Equal(0, db.GetValue("SELECT COUNT(*) FROM Path"))
         Assert.Equal(1, CInt(db.Lightpath.Count))
@@ -113,12 +121,13 @@ Public Class DataManagerTests
         c.DataToLoad = ConverterLoadTypes.All_Elements
         c.Synchronize()
         Assert.Equal({10, 20, 30}, {c(0), c(1), c(2)})
-        c.Remove(20)
+        Assert.True(c.Remove(20))
+        Assert.False(c.Remove(99))
         Assert.Equal(30, c.IndexToID(1))
         Assert.Equal(1, c.IDToIndex(30))
         c.Add(40)
         Assert.Equal(2, c.IDToIndex(40))
-        c.RemoveAt(0)
+        Assert.True(c.RemoveAt(0))
         Assert.Equal(0, c.IDToIndex(30))
         Assert.Throws(Of IndexOutOfRangeException)(Function() c.RemoveAt(5))
 

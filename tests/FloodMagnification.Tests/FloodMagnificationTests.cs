@@ -134,4 +134,20 @@ public class FloodMagnificationTests
         Assert.Equal(2, Field<ComboBox>(parameters, "cBVolumnUnit").SelectedIndex);
         main.Close();
     }
+
+    [Fact]
+    public void ClosingTheParametersWindowHidesItAndSetParametersShowsItAgain()
+    {
+        var main = new frFloodMagnification();
+        main.Show();
+        var parameters = Field<frParameters>(main, "frparameters");
+        Field<TextBox>(parameters, "tBDataFile").Text = "typical.txt";
+        parameters.Close();
+        Assert.False(parameters.Visible);
+        Assert.False(parameters.IsDisposed);
+        Field<ToolStripMenuItem>(main, "设置参数SToolStripMenuItem").PerformClick();
+        Assert.True(parameters.Visible);
+        Assert.Equal("typical.txt", Field<TextBox>(parameters, "tBDataFile").Text);
+        main.Close();
+    }
 }

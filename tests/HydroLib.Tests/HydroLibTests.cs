@@ -129,6 +129,8 @@ public class HydroLibTests
         var sdcc = new StorageDischargeCapacityCurve(sc, dcc);
         Assert.Equal(500, sdcc.GetDischarge(50), 6);
         Assert.Equal(20, sdcc.GetStorage(200), 6);
+        Assert.Equal(1001, sdcc.VQ.GetLength(0));
+        Assert.Equal(1000, sdcc.GetDischarge(100), 6);
 
         // Storage 0, inflow 1000 m3/s through an hour: (0 + 1000 - 0) - 2V/3600 = q(V) = 10 V / 1e6
         // gives V = 1000 / (10/1e6 + 2/3600) = 1.7682e6 m3 and q = 17.68 m3/s.
@@ -204,8 +206,10 @@ public class HydroLibTests
 
         // From the first day no longer span keeps its running departure from its own mean at or above 0,
         // so it stays 10; days 2 to 5 (30 10 30 10) even out to 20; the last day is a stage of its own.
-        IntervalAverageDischargeTable regulated = new DailyRunoffRegulation(table, 1e9).regulate();
-        Assert.Equal(new double[] { 10, 20, 20, 20, 20, 30 }, regulated.IntervalAverageDischarges.Select(d => d.Value));
+        var regulation = new DailyRunoffRegulation(table, 1e9);
+        IntervalAverageDischargeTable regulated = regulation.regulate();
+        Assert.Equal(new double[] { 10, 20, 20, 20, 20, 30 }, regulated.IntervalAverageDischarges.Select(d => d.Value).ToArray());
+        Assert.Equal(new double[] { 10, 20, 20, 20, 20, 30 }, regulation.regulate().IntervalAverageDischarges.Select(d => d.Value));
         Assert.Equal(table.GetSum(0, 5), regulated.GetSum(0, 5), 6);
     }
 }

@@ -84,9 +84,9 @@ namespace HydroLib.Hydropower
             // 0, for subclasses to overwrite.
             InitializeRegulatediadt();
 
-            // startingIndexInTable is not reset, so a second call continues from where the first
-            // stopped. FindRegulationPeriod must return an index no smaller than its
-            // argument for the loop to advance.
+            // Each call starts from the table's first period. FindRegulationPeriod must return an
+            // index no smaller than its argument for the loop to advance.
+            startingIndexInTable = 0;
             while(startingIndexInTable < iadt.IntervalAverageDischarges.Count)
             {
                 endingIndexInTable = FindRegulationPeriod(startingIndexInTable);
