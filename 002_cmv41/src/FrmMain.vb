@@ -30,7 +30,7 @@ Public Class FrmMain
     Friend WithEvents ButtonSuppCompte As New Button With {.Name = "ButtonSuppCompte", .Location = New Point(145, 365), .Size = New Size(130, 25)}
     Friend WithEvents ButtonSuppOperation As New Button With {.Name = "ButtonSuppOperation", .Location = New Point(280, 365), .Size = New Size(130, 25)}
     Friend WithEvents ButtonSuppAuto As New Button With {.Name = "ButtonSuppAuto", .Location = New Point(415, 365), .Size = New Size(130, 25)}
-    Friend WithEvents ButtonSuppEnv As New Button With {.Name = "ButtonSuppEnv", .Location = New Point(550, 365), .Size = New Size(130, 25)}
+    Friend WithEvents ButtonSuppEnv As New Button With {.Name = "ButtonSuppEnv", .Location = New Point(550, 365), .Size = New Size(155, 25)}
     Friend WithEvents ButtonImprimer As New Button With {.Name = "ButtonImprimer", .Location = New Point(710, 365), .Size = New Size(130, 25)}
 
     Public Sub New()
@@ -130,6 +130,12 @@ Public Class FrmMain
         bdd_supp_compte()
         DataGridView1.Rows.Clear()
         calcul_cumul()
+        ' The account's recurring operations and envelopes went with it.
+        bdd_affiche_auto()
+        Affiche_Env()
+        Label6.Text = ""
+        Label7.Text = ""
+        Label8.Text = ""
     End Sub
 
     Private Sub ButtonSuppDossier_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonSuppDossier.Click
@@ -138,6 +144,10 @@ Public Class FrmMain
         ListBoxCompte.Items.Clear()
         DataGridView1.Rows.Clear()
         DataGridView2.Rows.Clear()
+        ListBoxEnv.DataSource = Nothing
+        For Each solde As Label In {Label6, Label7, Label8, Label22, Label23}
+            solde.Text = ""
+        Next
     End Sub
 
     Private Sub ButtonImprimer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonImprimer.Click

@@ -11,6 +11,12 @@ CREATE TABLE auto (id INTEGER PRIMARY KEY, id_compte INTEGER, libelle TEXT, rubr
   periode TEXT, id_dossier INTEGER, debit DECIMAL, credit DECIMAL);
 CREATE TABLE env (id INTEGER PRIMARY KEY, id_dossier INTEGER, id_compte INTEGER, nom TEXT, montant DECIMAL,
   solde DECIMAL, date_prochaine DATETIME, periode CHAR(15));
+-- Recurring operations and envelopes belong to their account: deleting the account, alone or with its
+-- folder, deletes them too, as a cascading relationship would.
+CREATE TRIGGER compte_supp AFTER DELETE ON compte BEGIN
+  DELETE FROM auto WHERE id_compte = OLD.id_compte;
+  DELETE FROM env WHERE id_compte = OLD.id_compte;
+END;
 
 INSERT INTO dossier VALUES (1, 'Personnel', 'Comptes de la famille');
 INSERT INTO dossier VALUES (2, 'Association', 'Club de tennis');

@@ -122,6 +122,33 @@ Public Class CompteManagerTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAnAccountOrAFolderTakesItsRecurringOperationsAndEnvelopes()
+        Sql("INSERT INTO env VALUES (3, 2, 3, 'Tournoi', 10, 30, '2027-01-01 00:00:00', 'Mensuel')")
+        Using driver As New DialogDriver
+            Main.Show()
+        End Using
+        Main.ListBoxDossier.SelectedIndex = 0
+        Main.ListBoxCompte.SelectedIndex = 0
+        Main.ButtonSuppCompte.PerformClick()
+        Assert.Equal(0L, CLng(Sql("SELECT COUNT(*) FROM auto WHERE id_compte = 1")) + CLng(Sql("SELECT COUNT(*) FROM env WHERE id_compte = 1")))
+        Assert.Equal({"", "", ""}, {Main.Label6.Text, Main.Label7.Text, Main.Label8.Text})
+        Main.ListBoxDossier.SelectedIndex = 1
+        Main.ListBoxDossier.SelectedIndex = 0
+        Assert.Equal(0, Main.DataGridView2.Rows.Count)
+        Assert.Equal(0, Main.ListBoxEnv.Items.Count)
+
+        Main.ListBoxDossier.SelectedIndex = 1
+        Main.ListBoxCompte.SelectedIndex = 0
+        Main.ButtonSuppDossier.PerformClick()
+        Assert.Equal(0L, CLng(Sql("SELECT COUNT(*) FROM auto")) + CLng(Sql("SELECT COUNT(*) FROM env")))
+        Assert.Equal(0, Main.ListBoxEnv.Items.Count)
+        Assert.All({Main.Label6, Main.Label7, Main.Label8, Main.Label22, Main.Label23}, Sub(l) Assert.Equal("", l.Text))
+        Main.ListBoxDossier.SelectedIndex = 0
+        Assert.Equal(0, Main.DataGridView2.Rows.Count)
+        Main.Close()
+    End Sub
+
+    <Fact>
     Public Sub TheLanguageIsReadAndTheWindowTranslated()
         ModLangue.Get_Langage()
         Assert.Equal("Francais", ModDeclaration.langue)
