@@ -115,6 +115,34 @@ public class WirelessTests
     }
 
     [Fact]
+    public void GlobalAddsUpTheCountsAndAveragesTheUtilizationOverTheSwitches()
+    {
+        // The program's settings with the stand-in listed twice: two switches at 12 %, read in a domain of their own.
+        string settings = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile;
+        string one = System.Configuration.ConfigurationManager.AppSettings["Switches"];
+        string two = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".config");
+        File.WriteAllText(two, File.ReadAllText(settings).Replace("\"" + one + "\"", "\"" + one + ";" + one + "\""));
+        AppDomain domain = AppDomain.CreateDomain("two switches", null, new AppDomainSetup { ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, ConfigurationFile = two });
+        try
+        {
+            domain.DoCallBack(ReadGlobal);
+            Assert.Equal(new[] { "12", "12" }, (string[])domain.GetData("global"));
+        }
+        finally
+        {
+            AppDomain.Unload(domain);
+            File.Delete(two);
+        }
+    }
+
+    static void ReadGlobal()
+    {
+        DataRow[] rows = Table(new GlobalOne(null)).Rows.Cast<DataRow>().ToArray();
+        AppDomain.CurrentDomain.SetData("global", new[] { "Total Access Points", "WLAN Utilization (%)" }
+            .Select(name => rows.Single(r => (string)r[0] == name)[1].ToString()).ToArray());
+    }
+
+    [Fact]
     public void AViewSaysWhenTheSwitchDoesNotAnswer()
     {
         standIn.Stop();
@@ -138,6 +166,7 @@ public class WirelessTests
         Assert.Equal(new KeyValuePair<string, double>("DWS-4026", 3), new ClientBySwitchPieChart().Chart.Slices.Single());
 
         Assert.Equal(new[] { "00:05:5d:00:00:01", "00:05:5d:00:00:02" }, Column(new AllAPStatus(), "MAC Address"));
+        Assert.Equal(new[] { "DWL-8600AP", "DWL-3600AP" }, Column(new AllAPStatus(), "Type"));
         var one = new AllAPStatus("DWL-8600AP");
         Assert.Equal(new[] { "00:05:5d:00:00:01" }, Column(one, "MAC Address"));
         Assert.Equal(new[] { "Lobby" }, Column(one, "Location"));
@@ -208,6 +237,18 @@ public class WirelessTests
         Assert.Equal("admin", snmp.Get(Arc + ".5.11.0"));
         Assert.Equal("1", snmp.Get(Arc + ".5.6.0"));
         Assert.Equal("File transfer operation completed successfully", view.Grid.Rows[0].Cells[4].Value);
+    }
+
+    [Fact]
+    public void AFieldThatIsNotTakenIsShownAndNothingIsSent()
+    {
+        var view = new WirelessPlugIn.Tool.Switch();
+        view.FileName.Text = "not-sent.stk";
+        ClickHeader(view);
+        view.Start.PerformClick();
+        Assert.False(view.IsDisposed);
+        Assert.NotEmpty(view.Message.Text);
+        Assert.NotEqual("not-sent.stk", standIn.Client("public").Get(Arc + ".5.4.0"));
     }
 
     [Fact]

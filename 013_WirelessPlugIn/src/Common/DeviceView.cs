@@ -21,17 +21,22 @@ namespace WirelessPlugIn.Common
 
         protected static readonly GetOid Oids = new GetOid();
 
-        /// <summary>Runs read, or shows why the switch could not be read.</summary>
+        /// <summary>Runs read, or shows why the switch could not be read or a field not be taken.</summary>
         protected void Read(Action read)
         {
+            if (Message != null) Message.Text = "";
             try
             {
                 read();
             }
-            catch (TimeoutException ex)
+            catch (Exception ex) when (ex is TimeoutException || ex is FormatException)
             {
-                Message = new Label { Text = ex.Message, Dock = DockStyle.Top, ForeColor = Color.DarkRed, Height = 30 };
-                Controls.Add(Message);
+                if (Message == null)
+                {
+                    Message = new Label { Dock = DockStyle.Top, ForeColor = Color.DarkRed, Height = 30 };
+                    Controls.Add(Message);
+                }
+                Message.Text = ex.Message;
             }
         }
 

@@ -19,9 +19,10 @@ namespace WirelessPlugIn.Monitor
                 foreach (Device device in Device.Switches())
                 {
                     ApEntity status = Oids.GetApStatusEntity(device.Model);
-                    // The named model's own fields (GetApEntity) where the tree names one.
+                    // The named model's own fields (GetApEntity) where the tree names one; without one, the
+                    // type is the access point's hardware type from the status table.
                     ApEntity own = model == null ? status : Oids.GetApEntity(model);
-                    AddRows(table, device.Reader(), new[] { status.MacAddress, status.IP, status.Status, own.APName, own.Location, own.FirmwareVersion, own.Type }, device.Model);
+                    AddRows(table, device.Reader(), new[] { status.MacAddress, status.IP, status.Status, own.APName, own.Location, own.FirmwareVersion, model == null ? status.APName : own.Type }, device.Model);
                 }
                 foreach (DataRow row in table.Rows.Cast<DataRow>().Where(r => model != null && (string)r["Type"] != model).ToList())
                 {

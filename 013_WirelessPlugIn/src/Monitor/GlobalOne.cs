@@ -18,8 +18,10 @@ namespace WirelessPlugIn.Monitor
                     "WLAN Utilization (%)", "WLAN Bytes Transmitted", "WLAN Bytes Received", "WLAN Packets Transmitted", "WLAN Packets Received",
                     "WLAN Bytes Transmit Dropped", "WLAN Bytes Receive Dropped" };
                 long[] totals = new long[names.Length];
+                int switches = 0;
                 foreach (Device device in Device.Switches())
                 {
+                    switches++;
                     SwitchEntity oid = Oids.GetSwitchEntityGlobal(device.Model);
                     string[] oids = { oid.TotalAccessPoints, oid.ManagedAccessPoints, oid.DiscoveredAccessPoints, oid.ConnectionFailedAccessPoints,
                         oid.RougeAccessPoints, oid.StandaloneAccessPoints, oid.TotalClients, oid.AuthenticatedClients, oid.DetectedClients,
@@ -28,7 +30,8 @@ namespace WirelessPlugIn.Monitor
                     Snmp.SnmpClient snmp = device.Reader();
                     for (int i = 0; i < oids.Length; i++) totals[i] += Number(snmp.Get(oids[i]));
                 }
-                for (int i = 0; i < names.Length; i++) table.Rows.Add(names[i], totals[i]);
+                // WLAN Utilization is a percentage: the mean over the switches; the others are sums.
+                for (int i = 0; i < names.Length; i++) table.Rows.Add(names[i], i == 9 && switches > 0 ? (object)((double)totals[i] / switches) : totals[i]);
                 AddGrid(table);
             });
         }

@@ -29,14 +29,17 @@ namespace WirelessPlugIn.Tool
         {
             Device device = (Device)row.Tag;
             SwitchConfigureEntity oid = Oids.GetSwitchConfigureEntity(device.Model);
+            // Every field is read before the first SET, so a field that is not taken sends nothing.
+            int mode = int.Parse(Mode.Text), addressType = int.Parse(AddressType.Text), fileType = int.Parse(FileType.Text);
+            IPAddress server = IPAddress.Parse(ServerAddress.Text);
             Snmp.SnmpClient snmp = device.Writer();
-            snmp.Set(oid.TransferDownloadMode, int.Parse(Mode.Text));
-            snmp.Set(oid.ServerAddressType, int.Parse(AddressType.Text));
+            snmp.Set(oid.TransferDownloadMode, mode);
+            snmp.Set(oid.ServerAddressType, addressType);
             snmp.Set(oid.ServerAddress, ServerAddress.Text);
-            snmp.Set(oid.TransferDownloadServerIP, IPAddress.Parse(ServerAddress.Text));
+            snmp.Set(oid.TransferDownloadServerIP, server);
             snmp.Set(oid.TransferDownloadPath, Path.Text);
             snmp.Set(oid.TransferFilePathName, FileName.Text);
-            snmp.Set(oid.FileType, int.Parse(FileType.Text));
+            snmp.Set(oid.FileType, fileType);
             snmp.Set(oid.TransferDownloadUsername, User.Text);
             snmp.Set(oid.TransferDownloadPassword, Password.Text);
             snmp.Set(oid.TransferDownloadStart, 1);
@@ -78,11 +81,13 @@ namespace WirelessPlugIn.Tool
         {
             Device device = (Device)row.Tag;
             ApConfigureEntity oid = Oids.GetManagedApConfigureEntity(device.Model);
+            IPAddress server = IPAddress.Parse(ServerAddress.Text);
+            int groupSize = int.Parse(GroupSize.Text);
             Snmp.SnmpClient snmp = device.Writer();
-            snmp.Set(oid.WsAPCodeDownloadServerIP, IPAddress.Parse(ServerAddress.Text));
+            snmp.Set(oid.WsAPCodeDownloadServerIP, server);
             snmp.Set(oid.WsAPCodeDownloadFilename, FileName.Text);
             snmp.Set(oid.WsAPCodeDownloadMACAddress, (string)row.Cells[2].Value);
-            snmp.Set(oid.WsAPCodeDownloadGroupSize, int.Parse(GroupSize.Text));
+            snmp.Set(oid.WsAPCodeDownloadGroupSize, groupSize);
             snmp.Set(Oids.GetApConfigureEntity(device.Model).TftpCommand, 1);
             return Poll(device, oid.WsAPCodeDownloadStatus);
         }

@@ -70,6 +70,7 @@ namespace WirelessPlugIn.Tool
             {
                 if (true.Equals(row.Cells[0].Value)) row.Cells[row.Cells.Count - 1].Value = Run(row);
             }
+            Grid.AutoResizeColumn(Grid.Columns.Count - 1);
         }
 
         /// <summary>Sets the operation's values on the row's device, starts it, and returns its final status.</summary>
