@@ -1,8 +1,10 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
 using System.Drawing;
 using System.IO;
+using System.Threading;
 using System.Windows.Forms;
 
 // Designer code of the forms: only the controls the code uses or that carry its handlers, and the
@@ -149,12 +151,15 @@ namespace WindowsFormsApplication1
             Db = new Database();
             ComboBox1 = new ComboBox { Location = new Point(10, 10), Size = new Size(360, 21) };
             Button2 = new Button { Text = "刷新路径", Location = new Point(380, 9), Size = new Size(80, 23) };
-            ListView1 = new ListView { Location = new Point(10, 70), Size = new Size(450, 200), View = View.List };
+            ListView1 = new ListView { Location = new Point(10, 70), Size = new Size(450, 120), View = View.List, MultiSelect = false };
+            Win41 = new Win4 { ReadOnly = true, Location = new Point(10, 195), Size = new Size(450, 75) };
             BindingNavigator1 = new BindingNavigator(false) { Dock = DockStyle.None, Location = new Point(10, 40) };
             APreview = new ToolStripButton { Text = "预览" };
             BindingNavigator1.Items.Add(APreview);
             Button1 = new Button { Text = "取消", Location = new Point(385, 280), Size = new Size(75, 25) };
             Button2.Click += RefreshPath_Click;
+            ComboBox1.SelectedIndexChanged += ComboBox1_SelectedIndexChanged;
+            APreview.Click += APreview_Click;
             Button1.Click += Cancel_Click;
             ListView1.MouseDoubleClick += Item_MouseDoubleClick;
             HelpButton = true;
@@ -163,7 +168,31 @@ namespace WindowsFormsApplication1
             HelpButtonClicked += 试题浏览_HelpButtonClicked;
             Text = "试题浏览";
             ClientSize = new Size(470, 315);
-            Controls.AddRange(new Control[] { ComboBox1, Button2, BindingNavigator1, ListView1, Button1 });
+            Controls.AddRange(new Control[] { ComboBox1, Button2, BindingNavigator1, ListView1, Win41, Button1 });
+        }
+
+        /// <summary>
+        /// ListView1 lists the questions of the banks in the chosen folder.
+        /// </summary>
+        private void ComboBox1_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            ListView1.Items.Clear();
+            foreach (DataRow row in Db.Query("SELECT Question.Content FROM Question JOIN Bank ON Bank.ID = Question.BankID "
+                + "WHERE Bank.Folder = @p0 ORDER BY Question.ID", ComboBox1.Text).Rows)
+            {
+                ListView1.Items.Add(Convert.ToString(row[0]));
+            }
+        }
+
+        /// <summary>
+        /// 预览：所选试题显示在 Win41 中。
+        /// </summary>
+        private void APreview_Click(object sender, EventArgs e)
+        {
+            if (ListView1.SelectedItems.Count > 0)
+            {
+                Win41.Text = ListView1.SelectedItems[0].Text;
+            }
         }
 
         /// <summary>
@@ -333,11 +362,63 @@ namespace WindowsFormsApplication1
 
         private void InitializeComponent()
         {
-            progressBar1 = new ProgressBar { Location = new Point(10, 120), Size = new Size(280, 20), Step = 10 };
+            db = new Database();
+            treeView1 = new TreeView { Location = new Point(10, 10), Size = new Size(280, 100) };
+            progressBar1 = new ProgressBar { Location = new Point(10, 120), Size = new Size(200, 20), Step = 10 };
+            button1 = new Button { Text = "检测", Location = new Point(215, 118), Size = new Size(75, 25) };
+            button1.Click += button1_Click;
             Closing += 重复检测_Closing;
             Text = "试题重复检测";
             ClientSize = new Size(300, 160);
-            Controls.Add(progressBar1);
+            Controls.AddRange(new Control[] { treeView1, progressBar1, button1 });
+        }
+
+        /// <summary>
+        /// 检测：在线程 th 上逐题检查，试题内容与另一题相同的列入 treeView1。
+        /// </summary>
+        private void button1_Click(object sender, EventArgs e)
+        {
+            if (isChecking)
+            {
+                return;
+            }
+            isChecking = true;
+            treeView1.Nodes.Clear();
+            progressBar1.Value = 0;
+            th = new Thread(CheckRepeats) { IsBackground = true };
+            th.Start();
+        }
+
+        private void CheckRepeats()
+        {
+            DataTable questions = db.Query("SELECT ID, Content FROM Question ORDER BY ID");
+            Invoke(new MethodInvoker(delegate
+            {
+                progressBar1.Maximum = questions.Rows.Count;
+                progressBar1.Step = 1;
+            }));
+            var byContent = new Dictionary<string, List<string>>();
+            foreach (DataRow row in questions.Rows)
+            {
+                string content = Convert.ToString(row["Content"]);
+                if (!byContent.ContainsKey(content))
+                {
+                    byContent[content] = new List<string>();
+                }
+                byContent[content].Add("编号 " + row["ID"]);
+                Invoke(new MethodInvoker(RefreshdgvList));
+            }
+            Invoke(new MethodInvoker(delegate
+            {
+                foreach (KeyValuePair<string, List<string>> repeat in byContent)
+                {
+                    if (repeat.Value.Count > 1)
+                    {
+                        treeView1.Nodes.Add(new TreeNode(repeat.Key, repeat.Value.ConvertAll(id => new TreeNode(id)).ToArray()));
+                    }
+                }
+                isChecking = false;
+            }));
         }
     }
 

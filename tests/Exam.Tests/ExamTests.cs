@@ -88,20 +88,22 @@ public class ExamTests
     }
 
     [Fact]
-    public void QuestionBrowserRefreshesThePathAndPreviewsOnDoubleClick()
+    public void QuestionBrowserListsTheChosenFolderAndPreviewsOnDoubleClick()
     {
         var form = new 试题浏览();
         form.Show();
         Click(form, "Button2");
         var paths = Field<ComboBox>(form, "ComboBox1");
         Assert.Equal(new object[] { "题库/初一数学", "题库/初一语文", "题库/初二物理" }, paths.Items.Cast<object>());
-        Assert.Equal("题库/初一数学", paths.Text);
+        var list = Field<ListView>(form, "ListView1");
+        Assert.Equal(3, list.Items.Count);
 
-        bool previewed = false;
-        Field<ToolStripButton>(form, "APreview").Click += (s, e) => previewed = true;
+        paths.SelectedIndex = 1;
+        Assert.Equal(new[] { "“床前明月光”的下一句是____。" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
+        list.Items[0].Selected = true;
         typeof(ListView).GetMethod("OnMouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic)
-            .Invoke(Field<ListView>(form, "ListView1"), new object[] { new MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0) });
-        Assert.True(previewed);
+            .Invoke(list, new object[] { new MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0) });
+        Assert.Equal("“床前明月光”的下一句是____。", Field<Win4>(form, "Win41").Text);
         form.Close();
     }
 
@@ -148,10 +150,30 @@ public class ExamTests
     }
 
     [Fact]
-    public void DuplicateCheckStepsItsProgress()
+    public void DuplicateCheckListsARepeatedQuestionAndFillsTheBar()
     {
-        var form = new 试题重复检测();
-        typeof(试题重复检测).GetMethod("RefreshdgvList", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
-        Assert.Equal(10, Field<ProgressBar>(form, "progressBar1").Value);
+        string bank = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".db");
+        System.IO.File.Copy(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "questions.db"), bank);
+        UserConfig.OpenDatabase = bank;
+        try
+        {
+            new Database().Query("INSERT INTO Question VALUES (6, 2, '解答题', '解方程：2x - 3 = 7。', 'x = 5', 6)");
+            var form = new 试题重复检测();
+            form.Show();
+            Click(form, "button1");
+            DateTime deadline = DateTime.Now.AddSeconds(10);
+            while (Field<bool>(form, "isChecking") && DateTime.Now < deadline) Application.DoEvents();
+            TreeNode repeat = Field<TreeView>(form, "treeView1").Nodes.Cast<TreeNode>().Single();
+            Assert.Equal("解方程：2x - 3 = 7。", repeat.Text);
+            Assert.Equal(new[] { "编号 3", "编号 6" }, repeat.Nodes.Cast<TreeNode>().Select(n => n.Text));
+            var bar = Field<ProgressBar>(form, "progressBar1");
+            Assert.Equal(6, bar.Maximum);
+            Assert.Equal(bar.Maximum, bar.Value);
+            form.Close();
+        }
+        finally
+        {
+            UserConfig.OpenDatabase = null;
+        }
     }
 }
