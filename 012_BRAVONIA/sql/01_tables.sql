@@ -32,7 +32,7 @@ CREATE TABLE produce (produce_id INT AUTO_INCREMENT PRIMARY KEY, orderdetail_id 
 CREATE TABLE DeliverList (deliver_id INT AUTO_INCREMENT PRIMARY KEY, deliver_no VARCHAR(50), custom_id INT, deliver_date DATETIME, delivertype_id INT, manager_id INT, deliver_proval INT DEFAULT 0);
 CREATE TABLE DeliverDetail (deliverdetail_id INT AUTO_INCREMENT PRIMARY KEY, deliver_id INT, orderdetail_id INT, deliver_weight DECIMAL(18,2), deliver_num DECIMAL(18,2), deliver_workshop INT);
 CREATE TABLE PayMent (payment_id INT AUTO_INCREMENT PRIMARY KEY, custom_id INT, manager_id INT, payment_money DECIMAL(18,2), payment_date DATETIME, remark VARCHAR(200));
-CREATE TABLE HistoryArrearage (arrearage_id INT AUTO_INCREMENT PRIMARY KEY, custom_id INT, manager_id INT, arrearage_money DECIMAL(18,2), recorddate DATETIME, weight DECIMAL(18,2), balance DECIMAL(18,2));
+CREATE TABLE HistoryArrearage (arrearage_id INT AUTO_INCREMENT PRIMARY KEY, custom_id INT, manager_id INT, arrearage_money DECIMAL(18,2), recorddate DATETIME, weight DECIMAL(18,2) DEFAULT 0, balance DECIMAL(18,2) DEFAULT 0);
 CREATE TABLE Returnlist (list_id INT AUTO_INCREMENT PRIMARY KEY, custom_id INT, list_date DATETIME, list_visual INT DEFAULT 0, return_kp VARCHAR(50));
 CREATE TABLE ReturnDetail (detail_id INT AUTO_INCREMENT PRIMARY KEY, returnlist_id INT, product_id INT, product_color VARCHAR(50), product_size VARCHAR(50), product_weight DECIMAL(18,2), product_price DECIMAL(18,2));
 CREATE TABLE CompanyPlan (companyplan_id INT AUTO_INCREMENT PRIMARY KEY, product_id INT, companyplan_num DECIMAL(18,2), companyplan_year DATETIME, companyplan_date DATETIME);

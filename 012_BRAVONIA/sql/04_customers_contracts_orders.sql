@@ -15,12 +15,13 @@ CREATE VIEW v_arrearage AS
          (SELECT MAX(h.recorddate) FROM HistoryArrearage h WHERE h.custom_id = c.custom_id) AS lastdate
   FROM Custom c;
 
--- Reminders: customers in arrears under an active contract; tipdate (yyyyMMdd) is the last arrears record
--- plus the contract's reminder days, or a fixed-term contract's (type 5) own date.
+-- Reminders: customers in arrears under an active contract; tipdate (yyyyMMdd) is the next date on the
+-- contract's day of the month (this month's, or next month's once it has passed), or a fixed-term
+-- contract's (type 5) own date.
 CREATE VIEW v_tipdatedata AS
   SELECT c.custom_id, c.custom_name, c.manager_id AS oldmanagerid, a.arrearage_money, c.custom_tele, t.contract_id,
          DATE_FORMAT(IF(t.contracttype_id = 5, CAST(t.tip_date AS DATE),
-           DATE_ADD(IFNULL(a.lastdate, t.contract_date), INTERVAL IFNULL(t.tip_date, 0) DAY)), '%Y%m%d') AS tipdate,
+           DATE_FORMAT(CURDATE(), '%Y-%m-01') + INTERVAL (DAY(CURDATE()) > t.tip_date) MONTH + INTERVAL (t.tip_date - 1) DAY), '%Y%m%d') AS tipdate,
          t.contracttype_id, t.maxmoney
   FROM Custom c JOIN v_arrearage a ON a.custom_id = c.custom_id JOIN Contract t ON t.custom_id = c.custom_id AND t.isactive = 1
   WHERE c.custom_delete = 0;

@@ -99,15 +99,20 @@ BEGIN
   VALUES (pcustom, pmanager, IFNULL((SELECT h.arrearage_money FROM HistoryArrearage h WHERE h.custom_id = pcustom ORDER BY h.arrearage_id DESC LIMIT 1), 0) - pamount, pdate, 0, 0);
 END //
 
--- A payment goes, with its arrears record; the records after it owe its amount again.
+-- A payment goes, with the arrears record it added; the records after it owe its amount again. The records a
+-- customer's payments of one day add (weight and balance 0) follow those payments in order; the customer's
+-- first record, the opening arrears, is none of them.
 CREATE PROCEDURE p_delpayment(IN pid INT)
 BEGIN
   DECLARE pcustom INT;
   DECLARE pday DATETIME;
   DECLARE amount DECIMAL(18,2);
+  DECLARE earlier INT;
   DECLARE record INT;
   SELECT custom_id, payment_date, payment_money INTO pcustom, pday, amount FROM PayMent WHERE payment_id = pid;
-  SELECT MIN(arrearage_id) INTO record FROM HistoryArrearage WHERE custom_id = pcustom AND recorddate = pday AND weight = 0 AND balance = 0;
+  SELECT COUNT(*) INTO earlier FROM PayMent WHERE custom_id = pcustom AND payment_date = pday AND payment_id < pid;
+  SELECT arrearage_id INTO record FROM HistoryArrearage WHERE custom_id = pcustom AND recorddate = pday AND weight = 0 AND balance = 0
+    AND arrearage_id > (SELECT MIN(arrearage_id) FROM HistoryArrearage WHERE custom_id = pcustom) ORDER BY arrearage_id LIMIT earlier, 1;
   IF record IS NOT NULL THEN
     DELETE FROM HistoryArrearage WHERE arrearage_id = record;
     UPDATE HistoryArrearage SET arrearage_money = arrearage_money + amount WHERE custom_id = pcustom AND arrearage_id > record;

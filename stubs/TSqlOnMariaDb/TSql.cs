@@ -54,8 +54,19 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, @"\bisnull\s*\(", "IFNULL(", RegexOptions.IgnoreCase);
             code = Regex.Replace(code, @"@@identity|\bscope_identity\s*\(\s*\)", "LAST_INSERT_ID()", RegexOptions.IgnoreCase);
             // cast(0x… as nvarchar(n)) holds UTF-16 text; '…'+x+'…' joins strings.
-            code = Regex.Replace(code, @"\bcast\s*\(\s*(0x[0-9a-f]+)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT(CONVERT($1 USING utf16le) USING utf8mb4)", RegexOptions.IgnoreCase);
-            code = Regex.Replace(code, @"\btop\s+(\d+)\s+(.*)$", "$2 LIMIT $1", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+            code = Regex.Replace(code, @"\bcast\s*\(\s*0x([0-9a-f]*)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT(CONVERT(X'$1' USING utf16le) USING utf8mb4)", RegexOptions.IgnoreCase);
+            // top n: LIMIT n ends the SELECT that holds it, inside its parentheses where it is a subquery.
+            for (Match top = Regex.Match(code, @"\btop\s+(\d+)\s+", RegexOptions.IgnoreCase); top.Success; top = Regex.Match(code, @"\btop\s+(\d+)\s+", RegexOptions.IgnoreCase))
+            {
+                int end = top.Index + top.Length, depth = 0;
+                for (; end < code.Length; end++)
+                {
+                    if (code[end] == '(') depth++;
+                    else if (code[end] == ')' && depth-- == 0) break;
+                }
+                code = code.Substring(0, top.Index) + code.Substring(top.Index + top.Length, end - top.Index - top.Length).TrimEnd()
+                    + " LIMIT " + top.Groups[1].Value + code.Substring(end);
+            }
             // MariaDB takes a function's name only right before its '('.
             code = Regex.Replace(code, @"\b(sum|min|max|count|avg|year|month|day|convert|cast|replace|isnull|IFNULL|datediff|dateadd)\s+\(", "$1(", RegexOptions.IgnoreCase);
             code = Function(code, "convert", a => a.Count < 2 || a.Count > 3 || !Regex.IsMatch(a[0], @"^n?varchar", RegexOptions.IgnoreCase) ? null
@@ -65,7 +76,7 @@ namespace TSqlOnMariaDb
             code = Regex.Replace(code, Operand + @"(?:\s*\+\s*" + Operand + ")+", m =>
             {
                 var operands = Regex.Matches(m.Value, Operand).Cast<Match>().Select(o => o.Value).ToList();
-                return operands.Any(o => Regex.IsMatch(o, @"^(\u0001\d+\u0001|CAST\(.*\bAS CHAR(\(\d+\))?\)|CONVERT\(CONVERT\(0x.*)$", RegexOptions.Singleline))
+                return operands.Any(o => Regex.IsMatch(o, @"^(\u0001\d+\u0001|CAST\(.*\bAS CHAR(\(\d+\))?\)|CONVERT\(CONVERT\(X'.*)$", RegexOptions.Singleline))
                     ? "CONCAT(" + string.Join(",", operands) + ")" : m.Value;
             });
             // The date 0 is 1900-01-01; milliseconds become microseconds.

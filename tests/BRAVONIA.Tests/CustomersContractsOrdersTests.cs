@@ -29,10 +29,10 @@ public class CustomersContractsOrdersTests
         return site.Query("select custom_id from Custom where custom_no='" + no + "'");
     }
 
-    string Contract(string no, string customer, string type, string state = "1", string limit = "")
+    string Contract(string no, string customer, string type, string state = "1", string limit = "", string mday = "10")
     {
         return Get("PContractData.aspx", "type", "addcontract", "conId", no, "custom", customer, "ContrantType", type, "ydata", "2030-12-31",
-            "createData", "2026-01-01", "Contractcontent", "内容" + no, "mday", "10", "broud", "100000", "broudin", "正常", "broudout", "停止",
+            "createData", "2026-01-01", "Contractcontent", "内容" + no, "mday", mday, "broud", "100000", "broudin", "正常", "broudout", "停止",
             "limitdata", limit, "kaution", "8000", "cpType", "1", "state", state);
     }
 
@@ -120,6 +120,22 @@ public class CustomersContractsOrdersTests
         Assert.Equal("3", site.Query("select custom_level from Custom where custom_id=" + id));
     }
 
+    int MoneyTips()
+    {
+        var tips = System.Text.RegularExpressions.Regex.Match(Get("TipData.aspx", "type", "gettipcount", "moneytip", "1", "contracttip", "1"), "name:\"moneytip\",val:\"(\\d+)\"");
+        return tips.Success ? int.Parse(tips.Groups[1].Value) : 0;
+    }
+
+    [Fact]
+    public void AMonthlyContractRemindsOnItsDayOfTheMonth()
+    {
+        // Its day is today's (the page keeps days up to 28): due within three days, it is counted.
+        Customer("K102", "宁波纺织", "800");
+        int before = MoneyTips();
+        Assert.Equal("true", Contract("HT210", "宁波纺织", "1", mday: DateTime.Today.Day.ToString()));
+        Assert.Equal(before + (DateTime.Today.Day <= 28 ? 1 : 0), MoneyTips());
+    }
+
     [Fact]
     public void OrdersAreCheckedPlacedEditedApprovedAndQueried()
     {
@@ -203,5 +219,7 @@ public class CustomersContractsOrdersTests
         Get("import.aspx", "action", "custom");
         Assert.Equal("合肥市\t安徽省\t1", site.Query("select ci.f_name, p.f_name, c.manager_id from Custom c join City ci on ci.f_id=c.custom_city join Province p on p.f_id=ci.f_provinceid where c.custom_no='" + no + "'"));
         Assert.Equal("1500.00", site.Query("select h.arrearage_money from HistoryArrearage h join Custom c on c.custom_id=h.custom_id where c.custom_no='" + no + "'"));
+        // The opening arrears record shows in the day's report.
+        Assert.Contains(name, Get("saledailyreport.aspx", "type", "get1", "strdate", DateTime.Today.ToString("yyyy-MM-dd")));
     }
 }

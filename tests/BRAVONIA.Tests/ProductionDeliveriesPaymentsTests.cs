@@ -18,6 +18,41 @@ public class ProductionDeliveriesPaymentsTests
     static readonly string Today = DateTime.Today.ToString("yyyy-MM-dd");
 
     /// <summary>
+    /// Payments on two earlier days and today: the daily report lists each of today's records with the arrears
+    /// before the day, the sales report totals its last column, and deleting today's payment takes only its own
+    /// record (not the opening arrears of the same day).
+    /// </summary>
+    [Fact]
+    public void TheDailyReportTheSalesTotalsAndADeletedPaymentKeepTheArrearsRight()
+    {
+        Get("customerfiles.aspx", "type", "get5", "strmanagerid", "1", "strcustno", "Q001", "strcustname", "舟山渔具", "strcity", "1", "strlevel", "2",
+            "strcontactor", "孙八", "strmoblie", "138", "strtele", "0572", "strfax", "", "strarrearage", "500", "straddress", "湖州",
+            "strbusaddress", "", "strmailaddress", "", "strmaxordernum", "0");
+        string customer = site.Query("select custom_id from Custom where custom_no='Q001'");
+        foreach (var pay in new[] { Tuple.Create(-2, "100"), Tuple.Create(-1, "50"), Tuple.Create(0, "20") })
+        {
+            Assert.Contains("保存成功", Get("salePayment.aspx", "type", "get3", "customerid", "舟山渔具", "managerid", "1",
+                "paydate", DateTime.Today.AddDays(pay.Item1).ToString("yyyy-MM-dd"), "payamount", pay.Item2, "remark", ""));
+        }
+        Assert.Equal("500.00,400.00,350.00,330.00", site.Query("select group_concat(arrearage_money order by arrearage_id) from HistoryArrearage where custom_id=" + customer));
+
+        // Today's two records (the opening arrears and the payment), each after yesterday's 350.
+        string daily = Get("saledailyreport.aspx", "type", "get1", "strdate", Today);
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(daily, "\"舟山渔具\",\"350.00\"").Count);
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(Get("printtemplate.aspx", "action", "saledailyreport", "strdate", Today), "舟山渔具").Count);
+
+        // The totals row's last column (累计回款) adds up the managers' rows.
+        var cells = System.Text.RegularExpressions.Regex.Matches(Get("printtemplate.aspx", "action", "salereport", "date", Today), "'data12':'([0-9.]+)'");
+        double rows = 0;
+        for (int i = 0; i < cells.Count - 1; i++) rows += double.Parse(cells[i].Groups[1].Value);
+        Assert.True(rows > 0);
+        Assert.Equal(rows.ToString("0.00"), cells[cells.Count - 1].Groups[1].Value);
+
+        Get("salePayment.aspx", "type", "delpayment", "strid", site.Query("select max(payment_id) from PayMent where custom_id=" + customer));
+        Assert.Equal("500.00,400.00,350.00", site.Query("select group_concat(arrearage_money order by arrearage_id) from HistoryArrearage where custom_id=" + customer));
+    }
+
+    /// <summary>
     /// A whole run: order, production task, production output, delivery note, approval, payment; the arrears
     /// each step leaves, the ledger and the reports that show them.
     /// </summary>

@@ -22,7 +22,9 @@ public class RewritingTests
         Assert.Equal("select DATEDIFF(NOW(), d), ((YEAR(NOW())*12+MONTH(NOW()))-(YEAR(o)*12+MONTH(o))) from t;\n",
             TSql.Rewrite("select datediff(day,d,getdate()), datediff(month,o,getdate()) from t"));
         Assert.Equal("select a from t order by a LIMIT 1;\n", TSql.Rewrite("select top 1 a from t order by a"));
-        Assert.Equal("select 1 where n like CONCAT('%',CONVERT(CONVERT(0x61006200 USING utf16le) USING utf8mb4),'%');\n", TSql.Rewrite("select 1 where n like '%'+cast(0x61006200 as nvarchar(4000))+'%'"));
+        Assert.Equal("select b, IFNULL((select c from u where u.a = t.a order by d desc LIMIT 1),0) from t;\n", TSql.Rewrite("select b, isnull((select top 1 c from u where u.a = t.a order by d desc),0) from t"));
+        Assert.Equal("select 1 where n like CONCAT('%',CONVERT(CONVERT(X'61006200' USING utf16le) USING utf8mb4),'%');\n", TSql.Rewrite("select 1 where n like '%'+cast(0x61006200 as nvarchar(4000))+'%'"));
+        Assert.Equal("select 1 where n like CONCAT('%',CONVERT(CONVERT(X'' USING utf16le) USING utf8mb4),'%');\n", TSql.Rewrite("select 1 where n like '%'+cast(0x as nvarchar(4000))+'%'"));
         Assert.Equal("select a from t where d=CONCAT(CAST(Year(NOW()) AS CHAR(4)),'-',CAST(Month(NOW()) AS CHAR(2))) and (YEAR(NOW())*12+MONTH(NOW()))>IFNULL(b,'0')+1;\n",
             TSql.Rewrite("select a from t where d=convert(varchar(4),Year(getdate()))+'-'+convert(varchar(2),Month(getdate())) and (YEAR(getdate())*12+MONTH(getdate()))>isnull(b,'0')+1"));
         Assert.Equal("insert into t values ('2026-12-05 16:30:00');\n", TSql.Rewrite("insert into t values ('12/5/2026 4:30:00 PM')"));

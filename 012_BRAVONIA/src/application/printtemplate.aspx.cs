@@ -211,40 +211,40 @@ namespace BRAVONIA.application
                     this.result = this.result + "{";
                     for (int i = 0; i < (table.Columns.Count - 1); i++)
                     {
-                        switch (table.Columns[i].ColumnName)
+                        switch (table.Columns[i + 1].ColumnName)
                         {
                             case "year_arrears":
-                                yearArrears += Convert.ToDouble(row[i].ToString());
+                                yearArrears += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "lastmonth_arrears":
-                                lastMonthArrears += Convert.ToDouble(row[i].ToString());
+                                lastMonthArrears += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "thismonth_weight":
-                                thisMonthWeight += Convert.ToDouble(row[i].ToString());
+                                thisMonthWeight += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "year_weight":
-                                yearWeight += Convert.ToDouble(row[i].ToString());
+                                yearWeight += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "thismonth_balance":
-                                thisMonthBalance += Convert.ToDouble(row[i].ToString());
+                                thisMonthBalance += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "thismonth_payment":
-                                thisMonthPayment += Convert.ToDouble(row[i].ToString());
+                                thisMonthPayment += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "thismonth_arrears":
-                                thisMonthArrears += Convert.ToDouble(row[i].ToString());
+                                thisMonthArrears += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "lastmonth_balance":
-                                lastMonthBalance += Convert.ToDouble(row[i].ToString());
+                                lastMonthBalance += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "year_balance":
-                                yearBalance += Convert.ToDouble(row[i].ToString());
+                                yearBalance += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "lastmonth_payment":
-                                lastMonthPayment += Convert.ToDouble(row[i].ToString());
+                                lastMonthPayment += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                             case "year_payment":
-                                yearPayment += Convert.ToDouble(row[i].ToString());
+                                yearPayment += Convert.ToDouble(row[i + 1].ToString());
                                 break;
                         }
                         object current = this.result;
