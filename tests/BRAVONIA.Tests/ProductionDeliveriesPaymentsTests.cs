@@ -17,6 +17,15 @@ public class ProductionDeliveriesPaymentsTests
 
     static readonly string Today = DateTime.Today.ToString("yyyy-MM-dd");
 
+    /// <summary>A new customer of manager 1 with opening arrears; its id.</summary>
+    string Customer(string no, string name, string arrears)
+    {
+        Get("customerfiles.aspx", "type", "get5", "strmanagerid", "1", "strcustno", no, "strcustname", name, "strcity", "1", "strlevel", "2",
+            "strcontactor", "钱七", "strmoblie", "139", "strtele", "0573", "strfax", "", "strarrearage", arrears, "straddress", "嘉兴",
+            "strbusaddress", "", "strmailaddress", "", "strmaxordernum", "0");
+        return site.Query("select custom_id from Custom where custom_no='" + no + "'");
+    }
+
     /// <summary>
     /// Payments on two earlier days and today: the daily report lists each of today's records with the arrears
     /// before the day, the sales report totals its last column, and deleting today's payment takes only its own
@@ -25,10 +34,7 @@ public class ProductionDeliveriesPaymentsTests
     [Fact]
     public void TheDailyReportTheSalesTotalsAndADeletedPaymentKeepTheArrearsRight()
     {
-        Get("customerfiles.aspx", "type", "get5", "strmanagerid", "1", "strcustno", "Q001", "strcustname", "舟山渔具", "strcity", "1", "strlevel", "2",
-            "strcontactor", "孙八", "strmoblie", "138", "strtele", "0572", "strfax", "", "strarrearage", "500", "straddress", "湖州",
-            "strbusaddress", "", "strmailaddress", "", "strmaxordernum", "0");
-        string customer = site.Query("select custom_id from Custom where custom_no='Q001'");
+        string customer = Customer("Q001", "舟山渔具", "500");
         foreach (var pay in new[] { Tuple.Create(-2, "100"), Tuple.Create(-1, "50"), Tuple.Create(0, "20") })
         {
             Assert.Contains("保存成功", Get("salePayment.aspx", "type", "get3", "customerid", "舟山渔具", "managerid", "1",
@@ -59,10 +65,7 @@ public class ProductionDeliveriesPaymentsTests
     [Fact]
     public void AnOrderIsProducedDeliveredApprovedAndPaid()
     {
-        Get("customerfiles.aspx", "type", "get5", "strmanagerid", "1", "strcustno", "P001", "strcustname", "嘉兴经编", "strcity", "1", "strlevel", "2",
-            "strcontactor", "钱七", "strmoblie", "139", "strtele", "0573", "strfax", "", "strarrearage", "1000", "straddress", "嘉兴",
-            "strbusaddress", "", "strmailaddress", "", "strmaxordernum", "0");
-        string customer = site.Query("select custom_id from Custom where custom_no='P001'");
+        string customer = Customer("P001", "嘉兴经编", "1000");
         Get("PContractData.aspx", "type", "addcontract", "conId", "HT-P001", "custom", "嘉兴经编", "ContrantType", "1", "ydata", "2030-12-31", "createData", "2026-01-01",
             "Contractcontent", "c", "mday", "10", "broud", "", "broudin", "", "broudout", "", "limitdata", "", "kaution", "", "cpType", "0", "state", "1");
         Assert.Equal("true", Get("BookinSheetData.aspx", "type", "addsheet", "uid", "1", "addsheetdata", Today + "#嘉兴经编#" + Today + "#1$2#75D#灰#60#10#12#1#经编#^"));
