@@ -94,9 +94,9 @@ Public Class LightpathData
     Sub Update(ByVal lightpath As Lightpath)
         Try
             Connection.Open()
-            cmd.Parameters.AddWithValue("@ID", lightpath.LightpathID)
             cmd.CommandText = "UPDATE Lightpath SET SrcNodeID = @Source, DestNodeID = @Destination, " _
                             & "Wavelength = @Wavelength, Identifier = @Identifier WHERE LightpathID = @ID"
+            cmd.Parameters.AddWithValue("@ID", lightpath.LightpathID)
             cmd.Parameters.AddWithValue("@Source", lightpath.SourceID)
             cmd.Parameters.AddWithValue("@Destination", lightpath.DestinationID)
             cmd.Parameters.AddWithValue("@Wavelength", lightpath.Wavelength)
@@ -105,12 +105,12 @@ Public Class LightpathData
             cmd.CommandText = "DELETE FROM Path WHERE LightpathID = @ID"
             cmd.ExecuteNonQuery()
             cmd.CommandText = "INSERT INTO Path (LightpathID, LinkID, Fiber) VALUES (@ID, @LinkID, @Fiber)"
+            Dim linkID = cmd.Parameters.Add("@LinkID", DbType.Int32)
+            Dim fiber = cmd.Parameters.Add("@Fiber", DbType.Int32)
             For Each Route As LightpathRoute In lightpath.Path
-                cmd.Parameters.AddWithValue("@LinkID", Route.LinkID)
-                cmd.Parameters.AddWithValue("@Fiber", Route.Fiber)
+                linkID.Value = Route.LinkID
+                fiber.Value = Route.Fiber
                 cmd.ExecuteNonQuery()
-                cmd.Parameters.RemoveAt("@LinkID")
-                cmd.Parameters.RemoveAt("@Fiber")
             Next
         Finally
             cmd.Parameters.Clear()

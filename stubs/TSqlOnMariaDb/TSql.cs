@@ -56,7 +56,8 @@ namespace TSqlOnMariaDb
             // cast(0x… as nvarchar(n)) holds UTF-16 text; '…'+x+'…' joins strings.
             code = Regex.Replace(code, @"\bcast\s*\(\s*0x([0-9a-f]*)\s+as\s+nvarchar\s*(?:\(\s*\d+\s*\))?\s*\)", "CONVERT(CONVERT(X'$1' USING utf16le) USING utf8mb4)", RegexOptions.IgnoreCase);
             // top n: LIMIT n ends the SELECT that holds it, inside its parentheses where it is a subquery.
-            for (Match top = Regex.Match(code, @"\btop\s+(\d+)\s+", RegexOptions.IgnoreCase); top.Success; top = Regex.Match(code, @"\btop\s+(\d+)\s+", RegexOptions.IgnoreCase))
+            var tops = new Regex(@"\btop\s+(\d+)\s+", RegexOptions.IgnoreCase);
+            for (Match top = tops.Match(code); top.Success; top = tops.Match(code))
             {
                 int end = top.Index + top.Length, depth = 0;
                 for (; end < code.Length; end++)
