@@ -244,6 +244,8 @@ namespace FloodMagnification
         /// </summary>
         private void hScrollBarSelectDataPoint_Scroll(object sender, ScrollEventArgs e)
         {
+            if (designFlood == null)
+                return;
             //修改图形
             MyChartForFloodMagnification.DeleteSeries(chart, "数据点选择线");
             HScrollBar hsb = (HScrollBar)sender;

@@ -311,14 +311,17 @@ namespace FloodMagnification
             tBDesignFloodW1.Text = parametersTable.Rows[4].Cells[1].Value;
             tBW1Interval.Text = parametersTable.Rows[5].Cells[1].Value;
             tBModifiedDesignFloodW1.Text = string.Empty;
+            tBW1K.Text = string.Empty;
             tBTypicalFloodW2.Text = parametersTable.Rows[6].Cells[1].Value;
             tBDesignFloodW2.Text = parametersTable.Rows[7].Cells[1].Value;
             tBW2Interval.Text = parametersTable.Rows[8].Cells[1].Value;
             tBModifiedDesignFloodW2.Text = string.Empty;
+            tBW2K.Text = string.Empty;
             tBTypicalFloodW3.Text = parametersTable.Rows[9].Cells[1].Value;
             tBDesignFloodW3.Text = parametersTable.Rows[10].Cells[1].Value;
             tBW3Interval.Text = parametersTable.Rows[11].Cells[1].Value;
             tBModifiedDesignFloodW3.Text = string.Empty;
+            tBW3K.Text = string.Empty;
             // Text that matches no item leaves SelectedIndex at -1, so GetCoefficient then uses 1.
             cBVolumnUnit.Text = parametersTable.Rows[12].Cells[1].Value;
         }

@@ -21,7 +21,6 @@ namespace WindowsFormsApplication1
             XShapeButton1 = new Button { Text = "取消", Location = new Point(205, 120), Size = new Size(75, 25) };
             XShapeButton5.Click += XShapeButton6_Click;
             XShapeButton1.Click += XShapeButton1_Click;
-            Closing += 关于_Closing;
             Text = "关于";
             ClientSize = new Size(300, 160);
             Controls.AddRange(new Control[] { XShapeButton5, XShapeButton1 });
@@ -36,7 +35,6 @@ namespace WindowsFormsApplication1
         {
             XShapeButton2 = new Button { Text = "取消", Location = new Point(205, 120), Size = new Size(75, 25) };
             XShapeButton2.Click += YellowButton1_Click;
-            Closing += 注册_Closing;
             Text = "注册";
             ClientSize = new Size(300, 160);
             Controls.Add(XShapeButton2);
@@ -53,7 +51,6 @@ namespace WindowsFormsApplication1
             YellowButton1 = new Button { Text = "取消", Location = new Point(205, 120), Size = new Size(75, 25) };
             XShapeButton1.Click += XShapeButton1_Click;
             YellowButton1.Click += YellowButton1_Click;
-            Closing += 压缩数据库_Closing;
             Text = "压缩数据库";
             ClientSize = new Size(300, 160);
             Controls.AddRange(new Control[] { XShapeButton1, YellowButton1 });
@@ -275,7 +272,6 @@ namespace WindowsFormsApplication1
         {
             button2 = new Button { Text = "取消", Location = new Point(205, 120), Size = new Size(75, 25) };
             button2.Click += btnCancel_Click;
-            Closing += 搜索试题_Closing;
             Text = "搜索试题";
             ClientSize = new Size(300, 160);
             Controls.Add(button2);
@@ -298,7 +294,6 @@ namespace WindowsFormsApplication1
             dataGridView1.Columns.AddRange(new DataGridViewColumn[] { Column1, Column2, Column3, Column4 });
             button1 = new Button { Text = "显示全部", Location = new Point(395, 220), Size = new Size(75, 25) };
             button1.Click += btnShowAll_Click;
-            Closing += 查看试题_Closing;
             Load += 查看试题_Load;
             Text = "查看组卷";
             ClientSize = new Size(480, 255);
@@ -367,7 +362,6 @@ namespace WindowsFormsApplication1
             progressBar1 = new ProgressBar { Location = new Point(10, 120), Size = new Size(200, 20), Step = 10 };
             button1 = new Button { Text = "检测", Location = new Point(215, 118), Size = new Size(75, 25) };
             button1.Click += button1_Click;
-            Closing += 重复检测_Closing;
             Text = "试题重复检测";
             ClientSize = new Size(300, 160);
             Controls.AddRange(new Control[] { treeView1, progressBar1, button1 });

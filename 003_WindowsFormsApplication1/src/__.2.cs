@@ -50,21 +50,11 @@ namespace WindowsFormsApplication1
         /// </summary>
         private void YellowButton1_Click(object sender, System.EventArgs e)
         {
-            // Closes the dialog with Cancel. The Closing handler still sends F1 afterwards.
+            // Closes the dialog with Cancel.
             DialogResult = System.Windows.Forms.DialogResult.Cancel;
         }
 
 
-        /// <summary>
-        /// 关闭时发送F1键
-        /// </summary>
-        private void 注册_Closing(object sender, System.ComponentModel.CancelEventArgs e)
-        {
-            // Runs on every close path. The keystroke goes to the active window and needs a
-            // running message loop.
-            System.Windows.Forms.SendKeys.Send("{F1}");
-
-        }
 
         /// <summary>
         /// Runs once, before the first instance of the form is created or constant is used.

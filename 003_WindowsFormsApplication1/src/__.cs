@@ -27,22 +27,10 @@ namespace WindowsFormsApplication1
         /// </summary>
         private void XShapeButton1_Click(object sender, System.EventArgs e)
         {
-            // Closes the dialog with Cancel. The Closing handler below still runs.
+            // Closes the dialog with Cancel.
             DialogResult = System.Windows.Forms.DialogResult.Cancel;
         }
 
-        /// <summary>
-        /// 关闭时发送F1键
-        /// </summary>
-        private void 关于_Closing(object sender, System.ComponentModel.CancelEventArgs e)
-        {
-            // The keystroke goes to whichever window is active when it is processed, not
-            // necessarily this form. SendKeys.Send needs a running message loop and throws without
-            // one. Closing runs on every close path, so F1 is sent for OK, Cancel and the
-            // title-bar close alike.
-            System.Windows.Forms.SendKeys.Send("{F1}");
-
-        }
         private System.ComponentModel.IContainer WindowsFormsDesignerComponentsContainer;
         private System.Windows.Forms.Label lblVersion;
         private System.Windows.Forms.Label lblActivate;

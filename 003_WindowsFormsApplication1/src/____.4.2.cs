@@ -73,15 +73,6 @@ namespace WindowsFormsApplication1
         }
 
         /// <summary>
-        /// SendKeys queues an F1 key press for whichever window holds focus when it is processed.
-        /// That window is not necessarily this form, which is still closing.
-        /// </summary>
-        private void 搜索试题_Closing(object sender, CancelEventArgs e)
-        {
-            SendKeys.Send("{F1}");
-        }
-
-        /// <summary>
         /// This runs once, before the first instance or static member of this form is used. If
         /// Word.Startup throws, every later use of the form raises TypeInitializationException.
         /// </summary>

@@ -137,13 +137,6 @@ namespace WindowsFormsApplication1
             LoadPaperList(-1, -1, -1);
         }
 
-        private void 查看试题_Closing(object sender, CancelEventArgs e)
-        {
-            // SendKeys queues an F1 key press for whichever window has focus when it is processed,
-            // which need not be this form.
-            SendKeys.Send("{F1}");
-        }
-
         private void 查看试题_Load(object sender, EventArgs e)
         {
         }

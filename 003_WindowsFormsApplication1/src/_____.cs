@@ -67,16 +67,6 @@ namespace WindowsFormsApplication1
             DialogResult = System.Windows.Forms.DialogResult.Abort;
         }
 
-        /// <summary>
-        /// 关闭时发送F1键
-        /// </summary>
-        private void 压缩数据库_Closing(object sender, System.ComponentModel.CancelEventArgs e)
-        {
-            // Sent on every close, including Abort and Cancel. The key reaches whichever window is
-            // active, not only this form.
-            System.Windows.Forms.SendKeys.Send("{F1}");
-
-        }
 
 
     }

@@ -66,14 +66,6 @@ namespace WindowsFormsApplication1
         private ToolTip toolTip1;
 
         /// <summary>
-        /// The F1 key press is queued for whichever window has focus when SendKeys processes it.
-        /// </summary>
-        private void 重复检测_Closing(object sender, CancelEventArgs e)
-        {
-            SendKeys.Send("{F1}");
-        }
-
-        /// <summary>
         /// Each call advances the bar by its Step, and Value stops at Maximum rather than going
         /// past it. This touches a control, so work running on th must reach it through Invoke.
         /// </summary>

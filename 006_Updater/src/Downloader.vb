@@ -94,6 +94,7 @@ Public Class Downloader
 
                 Catch ex As Exception
 
+                    IsDownloading = False
                     MsgBox(ex.Message)
 
                 End Try
@@ -120,6 +121,7 @@ Public Class Downloader
 
         ElseIf Not e.Error Is Nothing Then
 
+            IsDownloading = False
             MsgBox(e.Error.ToString, MsgBoxStyle.Exclamation, "Error")
             Exit Sub
 
@@ -129,6 +131,7 @@ Public Class Downloader
         ' finished.
         _downloadedFiles.Add(_filesToDownload(_fileIndex))
         _fileIndex = _fileIndex + 1
+        IsDownloading = False
 
         If _fileIndex = _filesToDownload.Count Then
 
@@ -139,8 +142,6 @@ Public Class Downloader
         Else
 
             QueueNextFile()
-
-            IsDownloading = False
 
         End If
 

@@ -44,18 +44,31 @@ Public Class Map
     End Property
 
     Public Sub LoadMap(ByVal path As String)
-        Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-        Dim fs As System.IO.FileStream = File.OpenRead(path)
+        Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter With {.Binder = New MapFileBinder}
 
-        With bf
-            MapGUID = CType(.Deserialize(fs), System.Guid)
-            MetersPerPixel = DirectCast(.Deserialize(fs), Long)
-            MapImage = CType(.Deserialize(fs), Bitmap)
-            Locations = CType(.Deserialize(fs), List(Of DataManager.LOCATION))
-        End With
-
-        fs.Close()
+        Using fs As System.IO.FileStream = File.OpenRead(path)
+            With bf
+                MapGUID = CType(.Deserialize(fs), System.Guid)
+                MetersPerPixel = DirectCast(.Deserialize(fs), Long)
+                MapImage = CType(.Deserialize(fs), Bitmap)
+                Locations = CType(.Deserialize(fs), List(Of DataManager.LOCATION))
+            End With
+        End Using
     End Sub
+    ''' <summary>
+    '''     Lets a map file name only the types that SaveMap writes.
+    ''' </summary>
+    Private Class MapFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Private Shared ReadOnly MapTypes As Type() = {GetType(Guid), GetType(Long), GetType(Bitmap), GetType(Point), _
+            GetType(List(Of DataManager.LOCATION)), GetType(DataManager.LOCATION), GetType(DataManager.LOCATION())}
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim found As Type = MapTypes.FirstOrDefault(Function(t) t.FullName = typeName)
+            If found Is Nothing Then Throw New System.Runtime.Serialization.SerializationException("Not a map file type: " & typeName)
+            Return found
+        End Function
+    End Class
     Public Sub SaveMap(ByVal path As String)
         Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
         Dim fs As System.IO.FileStream = File.Create(path)

@@ -150,4 +150,14 @@ public class FloodMagnificationTests
         Assert.Equal("typical.txt", Field<TextBox>(parameters, "tBDataFile").Text);
         main.Close();
     }
+    [Fact]
+    public void MovingTheDataPointScrollbarBeforeAnyRunDoesNothing()
+    {
+        var main = new frFloodMagnification();
+        main.Show();
+        var bar = Field<HScrollBar>(main, "hScrollBarSelectDataPoint");
+        typeof(ScrollBar).GetMethod("OnScroll", BindingFlags.Instance | BindingFlags.NonPublic)
+            .Invoke(bar, new object[] { new ScrollEventArgs(ScrollEventType.SmallIncrement, 1) });
+        main.Close();
+    }
 }

@@ -38,6 +38,13 @@ public class HydroLibTests
         Flood flood = ObjectFactory.GetFlood(tables[0]);
         Assert.Equal("Flood A", flood.Name);
         Assert.Equal(300, flood.DischargeHydrograph[1].Discharge);
+
+        // A table without columns, as ToString writes it, is followed by a blank line and the next table.
+        File.WriteAllText(file, new TextTable("Empty").ToString() + Environment.NewLine + tables[1].ToString());
+        List<TextTable> again = TextFileReader.Read(file, '\t');
+        Assert.Equal(new[] { "Empty", "Numbers" }, again.Select(t => t.Name));
+        Assert.Empty(again[0].Columns);
+        Assert.Equal(2, again[1].Rows.Count);
         Assert.ThrowsAny<Exception>(() => tables[0].AddRow("only one field"));
     }
 
@@ -52,6 +59,9 @@ public class HydroLibTests
         // A cubic spline through points of a straight line is that line.
         double[,] line = { { 0, 1 }, { 1, 3 }, { 2, 5 }, { 3, 7 } };
         Assert.Equal(4, Interpolation.CubicSplineInterpolate(line, 1.5, 10), 2);
+        // A last chord far shorter than the others still samples each segment a few times.
+        double[,] shortEnd = { { 0, 1 }, { 100, 201 }, { 200, 401 }, { 200.001, 401.002 } };
+        Assert.Equal(101, Interpolation.CubicSplineInterpolate(shortEnd, 50, 10), 2);
     }
 
     [Fact]
@@ -60,6 +70,9 @@ public class HydroLibTests
         Assert.Equal(12300, DataFormatter.Round(12345.678, 3), 6);
         Assert.Equal(32800, DataFormatter.Round(32835, 3), 6);
         Assert.Equal(1.24, DataFormatter.Round(1.235, 3), 9);
+        Assert.Equal(0, DataFormatter.Round(0, 3));
+        Assert.Equal(-1.23, DataFormatter.Round(-1.234, 3), 9);
+        Assert.Equal(0.00000123, DataFormatter.Round(0.000001234, 3), 12);
 
         Assert.True(Validation.IsPositiveInteger("+42"));
         Assert.False(Validation.IsPositiveInteger("042"));

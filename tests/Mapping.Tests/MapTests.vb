@@ -22,4 +22,18 @@ Public Class MapTests
         Assert.Equal(New Point(4, 5), back.Locations.Single().Location)
         IO.File.Delete(file)
     End Sub
+
+    <Fact>
+    Public Sub MapFileHoldingAnotherTypeIsRefused()
+        Dim file As String = IO.Path.GetTempFileName()
+        Using fs As IO.FileStream = IO.File.Create(file)
+            Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            bf.Serialize(fs, Guid.NewGuid)
+            bf.Serialize(fs, 10L)
+            bf.Serialize(fs, New Collections.Hashtable)
+        End Using
+
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Sub() Call New Map().LoadMap(file))
+        IO.File.Delete(file)
+    End Sub
 End Class

@@ -2,6 +2,7 @@ Imports System.Diagnostics
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Threading
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -93,5 +94,51 @@ Public Class Form1Tests
             Assert.StartsWith("Connection Error:", driver.Shown.Single())
             form.Close()
         End Using
+    End Sub
+
+    Private Shared Sub WaitFor(condition As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(30)
+        While Not condition() AndAlso Now < until
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub AFailedFileCanBeRetriedAndTheDownloaderStaysBusyUntilTheLastFile()
+        Dim previous = SynchronizationContext.Current
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "Updates"))
+        Dim first As String = Path.Combine(folder, "first.dll"), second As String = Path.Combine(folder, "second.dll"), third As String = Path.Combine(folder, "third.dll")
+        File.WriteAllBytes(first, New Byte(200000) {})
+        File.WriteAllBytes(third, New Byte(200000) {})
+        Dim d As New Updater.Downloader With {.DownloadDirectory = Path.Combine(folder, "Updates")}
+        d.FilesToDownload.Add(New Uri(first).AbsoluteUri)
+        d.FilesToDownload.Add(New Uri(second).AbsoluteUri)
+        d.FilesToDownload.Add(New Uri(third).AbsoluteUri)
+        Dim busyOnThird As New List(Of Boolean), completed As Boolean = False
+        AddHandler d.DownloadProgressChanged, Sub(s, e) If e.FileIndex = 2 Then busyOnThird.Add(d.IsDownloading)
+        AddHandler d.DownloadComplete, Sub(s, e) completed = True
+        Try
+            Using driver As New DialogDriver
+                d.StartDownload()
+                WaitFor(Function() driver.Shown.Count > 0)
+                WaitFor(Function() Not d.IsDownloading)
+                Assert.False(d.IsDownloading)
+            End Using
+
+            File.WriteAllBytes(second, New Byte(200000) {})
+            d.StartDownload()
+            WaitFor(Function() completed)
+            Assert.True(completed)
+            Assert.NotEmpty(busyOnThird)
+            Assert.DoesNotContain(False, busyOnThird)
+            Assert.False(d.IsDownloading)
+            Assert.True(File.Exists(Path.Combine(folder, "Updates", "third.dll")))
+        Finally
+            SynchronizationContext.SetSynchronizationContext(previous)
+            Directory.Delete(folder, True)
+        End Try
     End Sub
 End Class

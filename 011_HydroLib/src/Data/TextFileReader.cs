@@ -42,6 +42,11 @@ namespace HydroLib.Data
                     if (!sr.EndOfStream)
                     {
                         str = sr.ReadLine();
+                        // A table without columns has only its name line before the blank line.
+                        if (IsInvalidDataLine(str, separator))
+                        {
+                            continue;
+                        }
                         string[] stringLine = str.Split(separator);
                         // A first row that begins with a number counts as data; generated column
                         // names are used and the row is kept as data.

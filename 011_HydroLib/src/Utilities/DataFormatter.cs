@@ -12,19 +12,25 @@ namespace HydroLib.Utilities
         /// 对前面的数字进行“四舍五入”的规则修约。
         /// </summary>
         /// <param name="value">原始数字。</param>
-        /// <param name="digits">保留的小数位数。</param>
+        /// <param name="digits">保留的有效数字位数。</param>
         /// <returns>修约后的数。</returns>
         public static double Round(double value, int digits)
         {
             double valueReturn = 0;
-            // Scaling by 1e8 decides which digits of the string are kept; digits counts leading
-            // characters of the scaled number, not decimal places.
+            // Zero, signs and values below 1 are taken out, so the scaled text below always starts
+            // with at least digits+2 figures.
+            if (value == 0)
+                return 0;
+            if (value < 0)
+                return -Round(-value, digits);
+            if (value < 1)
+                return Round(value * 10, digits) / 10;
+            // Scaling by 1e8 decides which digits of the string are kept; digits counts significant
+            // figures, not decimal places.
             int f = 100000000;
             //**********  先对数据乘以f  *******************
             value = value * f;
             string strNumber = value.ToString();
-            // Substring needs at least digits+2 characters in the scaled number's text, or it
-            // throws.
             string num1 = strNumber.Substring(0, digits + 1);
             string num2 = strNumber.Substring(digits + 1, strNumber.Length - (digits + 1));
             char[] c1 = num2.ToCharArray();

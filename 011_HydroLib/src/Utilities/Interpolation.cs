@@ -363,17 +363,16 @@ namespace HydroLib.Utilities
                 AA = (2 * (yy[_i] - yy[_i + 1]) / h[_i + 1] + My[_i]
                     + My[_i + 1]) / h[_i + 1] / h[_i + 1];
                 t = 0;
-                while (t <= h[_i + 1])
+                while (t < h[_i + 1])
                 {
                     BB = xx[_i] + (Mx[_i] + (w + y * t) * t) * t;
                     y_value = yy[_i] + (My[_i] + (z + AA * t) * t) * t;
                     X[num] = BB;
                     Y[num] = y_value;
                     num++;
-                    // The step is (h[last] - h[0]) / (additionalNode * segment count), and h[0] is
-                    // never assigned, so it is 0. If that step is zero or negative this loop never
-                    // ends.
-                    t = t + (h[_num] - h[0]) / (additionalNode * _num);
+                    // Each segment gets additionalNode samples along its own chord; a segment of
+                    // length 0 gets none.
+                    t = t + h[_i + 1] / additionalNode;
                 }
 
                 // Appends the exact end node so every segment finishes on a data point.

@@ -72,9 +72,9 @@ namespace HydroLib.Utilities
             {
                 for (int i = 0; i < strt.Length; i++)
                 {
-                    // Fields are not quoted; a value holding a comma moves the columns that follow
-                    // it.
-                    stringBuilder.Append(strt[i]);
+                    // A field holding a comma or a quote is quoted, so the columns that follow it
+                    // stay in place.
+                    stringBuilder.Append(strt[i].IndexOfAny(new[] { ',', '"' }) < 0 ? strt[i] : "\"" + strt[i].Replace("\"", "\"\"") + "\"");
                     // Every field, the last one too, is followed by a comma, so each line ends
                     // with a trailing comma.
                     stringBuilder.Append(",");
