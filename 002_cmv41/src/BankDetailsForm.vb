@@ -28,6 +28,7 @@ Public Class BankDetailsForm
         mon_adapter.SelectCommand.Parameters.AddWithValue("id_compte", CStr(ModDeclaration.ID_Compte))
         'remplissage dataset
         mon_adapter.Fill(ma_dataset, "compte")
+        ma_connection.Close()
 
         ' Rows(0) throws if no account matches the ID. Fields are read by position (3 to 11), so
         ' reordering the columns of compte shifts every label.
@@ -45,7 +46,6 @@ Public Class BankDetailsForm
         ma_dataset.Dispose()
         mon_adapter.Dispose()
         ma_dataset.Clear()
-        ma_connection.Close()
 
     End Sub
 

@@ -17,10 +17,12 @@ Module ModBDD
         Dim nb_dossier, i As Integer
 
         ' Connexion a la base de données
+        ' ConnectionString can only be set while the connection is closed, and Fill appends to
+        ' Records, so each function first closes and clears what a call that failed part-way left.
+        ' The data.mdb path is taken from the current working directory, not the program folder.
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
-        ' ConnectionString can only be set while the connection is closed, so every function must
-        ' reach Connection.Close or the next call fails here. The data.mdb path is taken from the
-        ' current working directory, not the program folder.
         Connection.Open()
 
         ' Listage des dossiers
@@ -61,6 +63,8 @@ Module ModBDD
         Dim nb_ligne As Integer
 
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -97,6 +101,8 @@ Module ModBDD
     Function bdd_supp_dossier() As Integer
 
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -169,6 +175,8 @@ Module ModBDD
     Function bdd_supp_compte() As Integer
 
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -218,6 +226,8 @@ Module ModBDD
     ' ------------------------------------------------------
     Function bdd_supp_operation() As Integer
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -246,6 +256,8 @@ Module ModBDD
     ' ------------------------------------------------------
     Function bdd_supp_operation_Auto() As Integer
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -271,6 +283,8 @@ Module ModBDD
     ' ------------------------------------------------------
     Function bdd_supp_operation_Env() As Integer
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -298,6 +312,8 @@ Module ModBDD
     Function bdd_check_op(ByVal id_op As Integer, ByVal ligne As Integer) As Integer
 
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -342,6 +358,8 @@ Module ModBDD
         Dim Nb_Operation, i As Integer
 
         ' Connexion a la base de données
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 
@@ -483,6 +501,8 @@ Module ModBDD
         FrmMain.DataGridView2.Columns(3).Width = 100
         FrmMain.DataGridView2.Columns(4).Width = 100
 
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory & "\data.mdb"
         Connection.Open()
 

@@ -11,6 +11,8 @@ Module ModCalcul
         Dim solde As Decimal
         Dim solde_ht As Decimal
 
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory() & "\data.mdb"
         Connection.Open()
         sql = "SELECT * FROM operations where id_dossier like " & ID_Dossier & " order by date1 DESC"
@@ -72,6 +74,8 @@ Module ModCalcul
         Dim solde_ht As Decimal
         Dim solde_env As Decimal
 
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory() & "\data.mdb"
         Connection.Open()
 
@@ -152,6 +156,8 @@ Module ModCalcul
         Dim dataset As New DataSet()
         Dim myAdapter As OleDbDataAdapter
 
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory() & "\data.mdb"
         Connection.Open()
 
@@ -261,6 +267,8 @@ Module ModCalcul
         Dim cmdsix As OleDbCommandBuilder
         Dim somme As Decimal
 
+        Connection.Close()
+        Records.Clear()
         Connection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Directory.GetCurrentDirectory() & "\data.mdb"
         Connection.Open()
 

@@ -16,7 +16,7 @@ Module ModLangue
     Public Declare Function WritePrivateProfileString Lib "kernel32" Alias _
             "WritePrivateProfileStringA" (ByVal lpApplicationName As String,
                                           ByVal lpKeyName As String,
-                                          ByVal lpString As String, ByVal lpFileName As String) As Long
+                                          ByVal lpString As String, ByVal lpFileName As String) As Integer
 
     '-------------------------------------------------------------------------------------------------------------------
     '-------------------------------------------------------------------------------------------------------------------
@@ -74,8 +74,8 @@ Module ModLangue
             If fich IsNot Nothing Then
                 ' On crée une instance de StreamReader
                 Dim objReader As StreamReader
-                ' Read as ASCII, so bytes outside that range come through as '?'.
-                objReader = New StreamReader(fich, Encoding.ASCII)
+                ' Read in the system's code page, as the INI functions read cm.ini.
+                objReader = New StreamReader(fich, Encoding.Default)
                 ' Se positionne au début du fichier
                 objReader.BaseStream.Seek(0, SeekOrigin.Begin)
                 ' Tant que l'on n'est pas à la fin on boucle
@@ -114,6 +114,7 @@ Module ModLangue
 
         Catch ex As Exception
             ' This is also reached when a section holds more than 51 pairs.
+            If fich IsNot Nothing Then fich.Close()
             MsgBox("Unexpected error n°1246. Please contact Northwind Software.")
             Get_Item = 0
         End Try

@@ -935,6 +935,10 @@ namespace WirelessPlugIn
             {
                 DownLoadFileToSwitch.Image = Image.FromFile("image/Sub_DownloadFiletoSwitch_Normal.bmp");
             }
+            else if (currentToolStatus == "SaveChanges")
+            {
+                SaveChanges.Image = Image.FromFile("image/Sub_SaveChanges_Normal.bmp");
+            }
         }
 
         /// <summary>

@@ -55,7 +55,7 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
 }
 
 /* Sets key=value in [section], adding the section or the key when missing; returns 1 on success. */
-long WritePrivateProfileStringA(const char *section, const char *key, const char *value, const char *file)
+int WritePrivateProfileStringA(const char *section, const char *key, const char *value, const char *file)
 {
     char *path = unix_path(file), line[4096], copy[4096];
     FILE *in = fopen(path, "r");

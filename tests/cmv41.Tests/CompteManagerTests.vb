@@ -95,6 +95,12 @@ Public Class CompteManagerTests
     End Sub
 
     <Fact>
+    Public Sub AQueryThatFailsPartWayLeavesTheNextOneWorking()
+        Assert.ThrowsAny(Of Exception)(Function() ModBDD.bdd_check_op(999, 0))
+        Assert.Equal(CInt(CLng(Sql("SELECT COUNT(*) FROM dossier"))), ModBDD.bdd_liste_dossier())
+    End Sub
+
+    <Fact>
     Public Sub DeletesTakeWhatBelongsToThem()
         ModDeclaration.ID_Operation = 4
         ModBDD.bdd_supp_operation()
@@ -157,6 +163,9 @@ Public Class CompteManagerTests
         ModLangue.Affiche_Item(n, Main)
         Assert.Equal("Dossiers", Main.Label1.Text)
         Assert.Equal("Supprimer l'operation", Main.ButtonSuppOperation.Text)
+        File.WriteAllBytes(Path.Combine(folder, "Lang", "Accents.lng"), System.Text.Encoding.Default.GetBytes("[FrmMain]" & vbCrLf & "Label1=Opérations" & vbCrLf))
+        Assert.Equal(1, ModLangue.Get_Item("Accents", "FrmMain"))
+        Assert.Equal("Opérations", ModLangue.Langage_Item(0, 1))
 
         ' The settings file is fixed when the module starts: the one in the first current folder.
         Dim ini As String = CStr(GetType(ModLangue).GetField("Fichier", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
