@@ -28,32 +28,38 @@ Public Class DatabaseAccess
     ''' element IDs, and Element holds LocationID.
     ''' </summary>
     Sub ClearAllData()
-        Connection.Open()
-        cmd.CommandText = "DELETE FROM Placement"
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "DELETE FROM Path"
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "DELETE FROM Lightpath"
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "DELETE FROM Link"
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "DELETE FROM Element"
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "DELETE FROM Location"
-        cmd.ExecuteNonQuery()
-        Connection.Close()
+        Try
+            Connection.Open()
+            cmd.CommandText = "DELETE FROM Placement"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Path"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Lightpath"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Link"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Element"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Location"
+            cmd.ExecuteNonQuery()
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     ''' <summary>
     ''' Path rows go before their Lightpath rows; sites, elements and links are kept.
     ''' </summary>
     Sub ClearLightpaths()
-        Connection.Open()
-        cmd.CommandText = "DELETE FROM Path"
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "DELETE FROM Lightpath"
-        cmd.ExecuteNonQuery()
-        Connection.Close()
+        Try
+            Connection.Open()
+            cmd.CommandText = "DELETE FROM Path"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "DELETE FROM Lightpath"
+            cmd.ExecuteNonQuery()
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     ''' <summary>

@@ -19,9 +19,12 @@ Public Class ElementData
         cmd.CommandText = "INSERT INTO Element (ID, LocationID, Type, Name) " _
         & " VALUES (" & Element.ID & ", " & Element.LocationID _
         & ", " & Element.Type & ", '" & Replace(Element.Name, "'", "''") & "' )"
-        Connection.Open()
-        cmd.ExecuteNonQuery()
-        Connection.Close()
+        Try
+            Connection.Open()
+            cmd.ExecuteNonQuery()
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     ''' <summary>

@@ -31,16 +31,19 @@ Public Class LightpathData
         End With
         ' No transaction ties these inserts together. If a route insert fails, the lightpath keeps
         ' only the routes written before it.
-        Connection.Open()
-        cmd.ExecuteNonQuery()
-        Dim Route As LightpathRoute
-        For Each Route In newLightpath.Path
-
-            cmd.CommandText = String.Format("INSERT INTO Path (LightpathID, LinkID, Fiber) " _
-                                            & "VALUES ({0},{1},{2})", newLightpath.LightpathID, Route.LinkID, Route.Fiber)
+        Try
+            Connection.Open()
             cmd.ExecuteNonQuery()
-        Next
-        Connection.Close()
+            Dim Route As LightpathRoute
+            For Each Route In newLightpath.Path
+
+                cmd.CommandText = String.Format("INSERT INTO Path (LightpathID, LinkID, Fiber) " _
+                                                & "VALUES ({0},{1},{2})", newLightpath.LightpathID, Route.LinkID, Route.Fiber)
+                cmd.ExecuteNonQuery()
+            Next
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -49,25 +52,28 @@ Public Class LightpathData
     Sub AddRange(ByVal lightpaths As Lightpath())
         Dim Lightpath As Lightpath
         Dim Route As LightpathRoute
-        Connection.Open()
-        For Each Lightpath In lightpaths
-            With Lightpath
-                cmd.CommandText = String.Format("INSERT INTO Lightpath " _
-                                                       & " (LightpathID, SrcNodeID, DestNodeID, Wavelength, " _
-                                                       & "Identifier)" _
-                                                       & " VALUES({0},{1} ,{2} ,{3}, {4} )", _
-                        .LightpathID, .SourceID, .DestinationID, .Wavelength, .Identifier)
-            End With
-            cmd.ExecuteNonQuery()
-        Next
-        For Each Lightpath In lightpaths
-            For Each Route In Lightpath.Path
-                cmd.CommandText = String.Format("INSERT INTO Path (LightpathID, LinkID, Fiber) " _
-                                                & "VALUES ({0},{1},{2})", Lightpath.LightpathID, Route.LinkID, Route.Fiber)
+        Try
+            Connection.Open()
+            For Each Lightpath In lightpaths
+                With Lightpath
+                    cmd.CommandText = String.Format("INSERT INTO Lightpath " _
+                                                           & " (LightpathID, SrcNodeID, DestNodeID, Wavelength, " _
+                                                           & "Identifier)" _
+                                                           & " VALUES({0},{1} ,{2} ,{3}, {4} )", _
+                            .LightpathID, .SourceID, .DestinationID, .Wavelength, .Identifier)
+                End With
                 cmd.ExecuteNonQuery()
             Next
-        Next
-        Connection.Close()
+            For Each Lightpath In lightpaths
+                For Each Route In Lightpath.Path
+                    cmd.CommandText = String.Format("INSERT INTO Path (LightpathID, LinkID, Fiber) " _
+                                                    & "VALUES ({0},{1},{2})", Lightpath.LightpathID, Route.LinkID, Route.Fiber)
+                    cmd.ExecuteNonQuery()
+                Next
+            Next
+        Finally
+            Connection.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' The Lightpath row is deleted first, then every Path row with that LightpathID.

@@ -32,22 +32,28 @@ Public Class LinkData
         cmd.CommandText = String.Format("INSERT INTO Link " _
                                         & " (ID, SrcID, DestID, Weight) " _
                                         & " VALUES ({0}, {1}, {2}, {3})", Link.ID, Link.Source, Link.Destination, 1)
-        Connection.Open()
-        cmd.ExecuteNonQuery()
-        Connection.Close()
+        Try
+            Connection.Open()
+            cmd.ExecuteNonQuery()
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     Sub AddRange(ByRef Collection As ArrayList)
         ' All inserts share one open connection. Rows written before a failing insert stay in the
         ' table.
-        Connection.Open()
-        For Each Link As LINK In Collection
-            cmd.CommandText = String.Format("INSERT INTO Link " _
-                                            & " (ID, SrcID, DestID, Weight) " _
-                                            & " VALUES ({0}, {1}, {2}, {3})", Link.ID, Link.Source, Link.Destination, 1)
-            cmd.ExecuteNonQuery()
-        Next
-        Connection.Close()
+        Try
+            Connection.Open()
+            For Each Link As LINK In Collection
+                cmd.CommandText = String.Format("INSERT INTO Link " _
+                                                & " (ID, SrcID, DestID, Weight) " _
+                                                & " VALUES ({0}, {1}, {2}, {3})", Link.ID, Link.Source, Link.Destination, 1)
+                cmd.ExecuteNonQuery()
+            Next
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     Sub Delete(ByVal ID As Integer)

@@ -36,24 +36,30 @@ Public Class LocationData
               & " VALUES  (" & Location.LocationID & ", '" & Replace(Location.Name, "'", "''") _
               & "', " & Location.Population & ", " & Location.Location.X _
               & " , " & Location.Location.Y & " )"
-        Connection.Open()
-        cmd.ExecuteNonQuery()
-        Connection.Close()
+        Try
+            Connection.Open()
+            cmd.ExecuteNonQuery()
+        Finally
+            Connection.Close()
+        End Try
     End Sub
 
     ''' <summary>
     ''' One open connection serves every insert. Rows written before a failing insert stay stored.
     ''' </summary>
     Sub AddRange(ByRef Collection As ArrayList)
-        Connection.Open()
-        For Each Location As LOCATION In Collection
-            cmd.CommandText = "INSERT INTO Location (LocationID, Name, Population, X, Y) " _
-              & " VALUES  (" & Location.LocationID & ", '" & Replace(Location.Name, "'", "''") _
-              & "', " & Location.Population & ", " & Location.Location.X _
-              & " , " & Location.Location.Y & " )"
-            cmd.ExecuteNonQuery()
-        Next
-        Connection.Close()
+        Try
+            Connection.Open()
+            For Each Location As LOCATION In Collection
+                cmd.CommandText = "INSERT INTO Location (LocationID, Name, Population, X, Y) " _
+                  & " VALUES  (" & Location.LocationID & ", '" & Replace(Location.Name, "'", "''") _
+                  & "', " & Location.Population & ", " & Location.Location.X _
+                  & " , " & Location.Location.Y & " )"
+                cmd.ExecuteNonQuery()
+            Next
+        Finally
+            Connection.Close()
+        End Try
     End Sub
     Sub Delete(ByVal ID As Integer)
         Try

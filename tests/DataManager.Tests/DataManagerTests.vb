@@ -76,6 +76,22 @@ Public Class DataManagerTests
     End Sub
 
     <Fact>
+    Public Sub AnInsertThatFailsLeavesTheConnectionClosedForTheNextCall()
+        db.Element.Add(New ELEMENT With {.ID = 1, .Name = "R1"})
+        Assert.ThrowsAny(Of Exception)(Sub() db.Element.Add(New ELEMENT With {.ID = 1, .Name = "R1"}))
+        Assert.Equal(2, db.Element.NewID())
+        db.Link.Add(New LINK With {.ID = 1})
+        Assert.ThrowsAny(Of Exception)(Sub() db.Link.AddRange(New ArrayList From {New LINK With {.ID = 1}}))
+        Assert.Equal(2, db.Link.NewID())
+        db.Location.Add(Loc(1, "Denver"))
+        Assert.ThrowsAny(Of Exception)(Sub() db.Location.AddRange(New ArrayList From {Loc(1, "Denver")}))
+        Assert.Equal(2, db.Location.NewID())
+        db.Lightpath.Add(New Lightpath With {.LightpathID = 1})
+        Assert.ThrowsAny(Of Exception)(Sub() db.Lightpath.AddRange({New Lightpath With {.LightpathID = 1}}))
+        Assert.Equal(2, db.Lightpath.NewID())
+    End Sub
+
+    <Fact>
     Public Sub LightpathsAreStoredWithTheirRoutes()
         Dim lp As New Lightpath With {.LightpathID = 4, .SourceID = 1, .DestinationID = 2, .Wavelength = 3, .Identifier = 9}
         lp.Path.Add(New LightpathRoute With {.LinkID = 7, .Fiber = 1})
