@@ -22,7 +22,7 @@ if ! mariadb --socket="$sock" -e "USE bravonia" >/dev/null 2>&1; then
   "$here/load.sh" bravonia
 fi
 
-# Folders the site writes into: chart images (the pages empty it) and backups.
+# Folders the site writes into: chart images (a chart page removes those older than an hour) and backups.
 mkdir -p "$site/application/temp" "$site/backup"
 if ! pgrep -f "fastcgi-mono-server4.*:9100" >/dev/null; then
   fastcgi-mono-server4 /applications=/:"$site" /socket=tcp:127.0.0.1:9100 >/tmp/bravonia-fastcgi.log 2>&1 &

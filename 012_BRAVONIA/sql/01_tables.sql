@@ -1,7 +1,7 @@
 -- BRAVONIA database on MariaDB (the stand-in for its SQL Server; server option lower_case_table_names=1).
 -- Identity keys are AUTO_INCREMENT; money is DECIMAL(18,2); soft deletes keep -1 in the *_delete columns.
 SET NAMES utf8mb4;
-CREATE TABLE userinfo (user_id INT AUTO_INCREMENT PRIMARY KEY, username VARCHAR(50), password VARCHAR(50), userpower INT DEFAULT 0, user_delete INT DEFAULT 0);
+CREATE TABLE userinfo (user_id INT AUTO_INCREMENT PRIMARY KEY, username VARCHAR(50), password VARCHAR(100), userpower INT DEFAULT 0, user_delete INT DEFAULT 0);
 CREATE TABLE module (module_id INT PRIMARY KEY, module_name VARCHAR(50), module_order INT);
 CREATE TABLE power (user_id INT, module_id INT, PRIMARY KEY (user_id, module_id));
 CREATE TABLE backupinfo (backupinfo_id INT AUTO_INCREMENT PRIMARY KEY, backupdate DATETIME, backuptype VARCHAR(10), user_id INT, remark VARCHAR(200));

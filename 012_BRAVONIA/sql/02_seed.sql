@@ -3,7 +3,8 @@
 SET NAMES utf8mb4;
 INSERT INTO module VALUES (1,'客户档案',1),(2,'合同管理',2),(3,'订单管理',3),(4,'生产任务',4),(5,'生产统计',5),(6,'发货管理',6),
   (7,'回款管理',7),(8,'销售计划',8),(9,'销售报表',9),(10,'数据字典',10),(11,'权限管理',11),(12,'数据备份',12);
-INSERT INTO userinfo (user_id, username, password, userpower, user_delete) VALUES (1,'admin','admin',1,0),(2,'zhangsan','123456',0,0);
+INSERT INTO userinfo (user_id, username, password, userpower, user_delete) VALUES (1,'admin','MjKiiIyPklhspUztz54pjg==:mhLmQYgYFbETDcd/w0Hgv+nJKIc=',1,0),
+  (2,'zhangsan','56skM5kx9s+Oouv6RXi/Iw==:xzSOb7UAhWijwXFLUHqZ/Li5PYY=',0,0);
 INSERT INTO power SELECT 1, module_id FROM module;
 INSERT INTO power VALUES (2,1),(2,3);
 INSERT INTO Manager (manager_id, manager_name, manager_no, manager_date, manager_address, manager_pid, manager_tell, manager_area, manager_note)

@@ -45,7 +45,7 @@ CREATE VIEW v_deliveryinfo AS
          d.orderdetail_id, d.deliver_weight, d.deliver_workshop
   FROM DeliverList l JOIN Custom c ON c.custom_id = l.custom_id LEFT JOIN DeliverDetail d ON d.deliver_id = l.deliver_id;
 
--- One row a delivered line; order_kp serves the one-day filter and order_kpid the range filter.
+-- One row a delivered line.
 CREATE VIEW v_dailydeliver AS
   SELECT d.deliverdetail_id, o.receive_date,
          (SELECT MAX(t.task_date) FROM taskdetail x JOIN tasklist t ON t.task_id = x.task_id WHERE x.orderdetail_id = od.orderdetail_id) AS task_date,
@@ -55,7 +55,7 @@ CREATE VIEW v_dailydeliver AS
          IFNULL((SELECT SUM(r.produce_weight) FROM produce r WHERE r.orderdetail_id = od.orderdetail_id), 0) AS produce_weight,
          (SELECT MAX(r.produce_date) FROM produce r WHERE r.orderdetail_id = od.orderdetail_id) AS produce_date,
          d.deliver_weight * od.product_saleprice AS deliver_balance, d.deliver_weight, l.deliver_date, t.f_name AS deliver_type, d.deliver_workshop,
-         o.order_kp, o.order_kp AS order_kpid
+         o.order_kp AS order_kpid
   FROM DeliverDetail d JOIN DeliverList l ON l.deliver_id = d.deliver_id JOIN OrderDetail od ON od.orderdetail_id = d.orderdetail_id
        JOIN Orderlist o ON o.order_id = od.orderlist_id JOIN Custom c ON c.custom_id = l.custom_id LEFT JOIN Product p ON p.product_id = od.product_id
        LEFT JOIN pworkshop w ON w.f_id = d.deliver_workshop LEFT JOIN DeliverType t ON t.f_id = l.delivertype_id

@@ -95,8 +95,10 @@ public class CustomersContractsOrdersTests
 
         Assert.Contains("<cell>HT201</cell><cell>绍兴印染</cell>", Get("PContractData.aspx", "type", "getallContract", "page", "1", "rows", "20"));
         Assert.Contains("HT209", Get("PContractData.aspx", "type", "getContractbycoustomname", "customname", "绍兴", "page", "1", "rows", "20"));
-        Assert.Contains("无数据", Get("PContractData.aspx", "type", "lookupcontractisactive", "customname", "绍兴", "page", "1", "rows", "20"));
-        Assert.Contains("无数据", Get("PContractData.aspx", "type", "contractisactive", "page", "1", "rows", "20"));
+        // Only the active contract, valid until 2030, is listed as valid.
+        Assert.Contains("<cell>HT209</cell>", Get("PContractData.aspx", "type", "lookupcontractisactive", "customname", "绍兴", "page", "1", "rows", "20"));
+        Assert.DoesNotContain("<cell>HT201</cell>", Get("PContractData.aspx", "type", "contractisactive", "page", "1", "rows", "20"));
+        Assert.Contains("<cell>HT209</cell>", Get("PContractData.aspx", "type", "contractisactive", "page", "1", "rows", "20"));
         Assert.Contains("5:'限期合同'", Get("PContractData.aspx", "type", "getContranctType"));
         Assert.Equal("{ flag:'true',bounds:'100000.00',ltpolicy:'正常',gtpolicy:'停止'}", Get("PContractData.aspx", "type", "restriction", "restriction_id",
             site.Query("select restriction_id from Contract where contract_no='HT201'")));
@@ -183,6 +185,69 @@ public class CustomersContractsOrdersTests
 
         Assert.Equal("true", Get("BookinSheetData.aspx", "type", "delsheetbyid", "sheet_id", second));
         Assert.Equal("1", site.Query("select order_visual from Orderlist where order_id=" + second));
+    }
+
+    /// <summary>
+    /// Names and texts holding markup, quotes and backslashes come back as they were stored, in grids that parse,
+    /// and the customer list reports the total number of customers, not those of its page.
+    /// </summary>
+    [Fact]
+    public void MarkupAndQuotesInStoredTextKeepTheGridsWellFormed()
+    {
+        const string name = "甲&乙<丙>\"丁'\\";
+        string id = Customer("K501", "甲乙", "100");
+        Assert.Equal("true", Contract("HT501", "甲乙", "1"));
+        Assert.Equal("true", Get("BookinSheetData.aspx", "type", "addsheet", "addsheetdata", "2026-12-20#甲乙#2026-12-25#1$1#150D#白#10#10#12#1#织布#急单^"));
+        string order = site.Query("select max(order_id) from Orderlist where custom_id=" + id);
+        // The site refuses markup in a request, so it is stored directly, as an import can store it.
+        site.Query("update Custom set custom_name='" + name.Replace("\\", "\\\\").Replace("'", "''") + "' where custom_id=" + id
+            + "; update OrderDetail set remark='<急&单>' where orderlist_id=" + order);
+        Func<string, System.Collections.Generic.Dictionary<string, object>> list = rows => (System.Collections.Generic.Dictionary<string, object>)new System.Web.Script.Serialization.JavaScriptSerializer()
+            .DeserializeObject(Get("customerfiles.aspx", "type", "get3", "strmanagerid", "1", "strcityid", "1", "page", "1", "rows", rows));
+        Assert.Equal(site.Query("select count(*) from v_customerinfo where manager_id='1' and custom_city='1'"), list("1")["records"]);
+        Assert.Contains(name, ((object[])list("100")["rows"]).Select(r => (string)((object[])((System.Collections.Generic.Dictionary<string, object>)r)["cell"])[2]));
+
+        foreach (string grid in new[] { Get("PContractData.aspx", "type", "getContractbycoustomname", "customname", "甲", "page", "1", "rows", "20"),
+            Get("BookinSheetData.aspx", "type", "getdetail", "orderid", order), Get("TipData.aspx", "type", "lookupbycustom", "customname", "甲", "page", "1", "rows", "10") })
+        {
+            var cells = System.Xml.Linq.XDocument.Parse(grid).Descendants("cell").Select(c => c.Value).ToList();
+            Assert.True(cells.Contains(name) || cells.Contains("<急&单>"), grid);
+        }
+    }
+
+    /// <summary>
+    /// An order is stored only with its lines; and an order over its customer's monthly quota stays over it when a
+    /// line is edited, as its other lines still count.
+    /// </summary>
+    [Fact]
+    public void AnOrderIsKeptOnlyWithItsLinesAndStaysOverItsQuota()
+    {
+        string id = Customer("K601", "德清纺织", "0", "100");
+        Contract("HT601", "德清纺织", "1");
+        site.Http.GetAsync("application/BookinSheetData.aspx?type=addsheet&addsheetdata=" + Uri.EscapeDataString("2026-12-20#德清纺织#2026-12-25#1$1#150D#白#十#10#12#1#织布#^")).Wait();
+        Assert.Equal("0", site.Query("select count(*) from Orderlist where custom_id=" + id));
+
+        Assert.Equal("true", Get("BookinSheetData.aspx", "type", "addsheet", "addsheetdata", "2026-12-20#德清纺织#2026-12-25#1$1#150D#白#60#10#12#1#织布#^"));
+        Assert.Equal("true", Get("BookinSheetData.aspx", "type", "addsheet", "addsheetdata", "2026-12-20#德清纺织#2026-12-25#1$1#150D#白#30#10#12#1#织布#^1#150D#黑#40#10#12#1#织布#^"));
+        string over = site.Query("select max(order_id) from Orderlist where custom_id=" + id);
+        Assert.Equal("1", site.Query("select order_valid from Orderlist where order_id=" + over));
+        string line = site.Query("select max(orderdetail_id) from OrderDetail where orderlist_id=" + over);
+        // 60 + 30 + 30 is still over 100.
+        Get("BookinSheetData.aspx", "type", "updateeditdetailssheet", "eorderid", over, "enameid", "1", "etype", "150D", "ecolor", "黑", "editnum", "30", "ebasicprice", "10",
+            "esaleprice", "12", "eworkshopid", "1", "eusertype", "织布", "eremark", "", "edetailid", line);
+        Assert.Equal("30.00", site.Query("select product_weight from OrderDetail where orderdetail_id=" + line));
+        Assert.Equal("1", site.Query("select order_valid from Orderlist where order_id=" + over));
+    }
+
+    [Fact]
+    public void AnUploadThatIsNoWorkbookIsNotStored()
+    {
+        string stored = Path.Combine(Site.Root, "src", "application", "import", "page.aspx");
+        File.Delete(stored);
+        var form = new MultipartFormDataContent();
+        form.Add(new ByteArrayContent(System.Text.Encoding.UTF8.GetBytes("<%@ Page Language=\"C#\" %>")), "MyUpFile", "page.aspx");
+        site.Http.PostAsync("application/import.aspx?action=upload", form).Wait();
+        Assert.False(File.Exists(stored));
     }
 
     static byte[] Workbook(bool xlsx, string name, string no)

@@ -59,6 +59,35 @@ public class ProductionDeliveriesPaymentsTests
     }
 
     /// <summary>
+    /// Whose orders are listed, and who may restore the database, come from the signed-in user, whatever the
+    /// request says: a user who sees only their own orders does not get another's by asking for all of them.
+    /// </summary>
+    [Fact]
+    public void TheSignedInUserDecidesWhatIsListedAndWhoRestores()
+    {
+        Customer("P101", "桐乡毛纺", "0");
+        Get("PContractData.aspx", "type", "addcontract", "conId", "HT-P101", "custom", "桐乡毛纺", "ContrantType", "1", "ydata", "2030-12-31", "createData", "2026-01-01",
+            "Contractcontent", "c", "mday", "10", "broud", "", "broudin", "", "broudout", "", "limitdata", "", "kaution", "", "cpType", "0", "state", "1");
+        Assert.Equal("true", Get("BookinSheetData.aspx", "type", "addsheet", "addsheetdata", Today + "#桐乡毛纺#" + Today + "#1$2#75D#灰#60#10#12#1#经编#^"));
+        string order = site.Query("select max(order_id) from Orderlist where user_id=1");
+        string line = site.Query("select max(orderdetail_id) from OrderDetail where orderlist_id=" + order);
+        site.Query("update userinfo set userpower=0 where user_id=2");
+        site.SignIn("zhangsan", "123456");
+        try
+        {
+            Assert.DoesNotContain("<row id=\"" + order + "\">", Get("BookinSheetData.aspx", "type", "getallbookinsheet", "order_valid", "0", "vis", "1", "uid", "1", "page", "1", "rows", "100"));
+            Assert.DoesNotContain("<row id=\"" + line + "\">", Get("saleTask.aspx", "action", "order", "uid", "1", "vis", "1", "ids", "0", "wsp", "1"));
+            Assert.Equal("false", Get("backupdata.aspx", "type", "restoredata", "uid", "1", "remark", "", "bakname", "2001-01-01"));
+        }
+        finally
+        {
+            site.SignIn("admin", "admin");
+        }
+        Assert.Contains("<row id=\"" + order + "\">", Get("BookinSheetData.aspx", "type", "getallbookinsheet", "order_valid", "0", "vis", "0", "uid", "2", "page", "1", "rows", "100"));
+        Assert.Contains("<row id=\"" + line + "\">", Get("saleTask.aspx", "action", "order", "uid", "2", "vis", "0", "ids", "0", "wsp", "1"));
+    }
+
+    /// <summary>
     /// A whole run: order, production task, production output, delivery note, approval, payment; the arrears
     /// each step leaves, the ledger and the reports that show them.
     /// </summary>
@@ -80,6 +109,8 @@ public class ProductionDeliveriesPaymentsTests
         Assert.Contains("<cell>嘉兴经编</cell>", Get("saleTask.aspx", "action", "sub", "id", task));
         Assert.Contains("<cell>锦纶短纤</cell>", Get("saleTask.aspx", "action", "task", "tid", task));
         Assert.Contains("<cell>T-P001</cell>", Get("saleTask.aspx", "action", "tasksearch", "ctm", "", "begin", Today, "end", Today, "rows", "10", "page", "1"));
+        Assert.Contains("<cell>T-P001</cell>", Get("saleTask.aspx", "action", "tasksearch", "ctm", "嘉兴", "begin", Today, "end", Today, "rows", "10", "page", "1"));
+        Assert.DoesNotContain("<cell>T-P001</cell>", Get("saleTask.aspx", "action", "tasksearch", "ctm", "绍兴", "begin", Today, "end", Today, "rows", "10", "page", "1"));
         Assert.Contains("result :\"1\"", Get("saleTask.aspx", "action", "save", "tid", task, "tno", "T-P001", "tdate", Today, "tasklist",
             site.Query("select taskdetail_id from taskdetail where task_id=" + task) + "/55/2", "userid", "1", "del", "0"));
         Assert.Equal("55.00", site.Query("select task_number from taskdetail where task_id=" + task));

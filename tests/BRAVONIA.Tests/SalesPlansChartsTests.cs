@@ -83,9 +83,9 @@ public class SalesPlansChartsTests
         Assert.Contains("删除公司计划成功", Get("application/saleplan.aspx", "action", "cdel", "rowid", plan));
         Assert.Equal("0", site.Query("select count(*) from CompanyPlan"));
 
-        Assert.Contains("公司计划添加成功", Get("application/saleplan.aspx", "action", "person", "oper", "padd", "pid", "1", "pnum", "40", "pdate", Today));
-        Assert.Contains("公司计划添加成功", Get("application/saleplan.aspx", "action", "person", "oper", "pdetail", "pid", "1", "pnum", "100", "pdate", Today));
-        Assert.Contains("月份总计划已经存在", Get("application/saleplan.aspx", "action", "person", "oper", "pdetail", "pid", "1", "pnum", "100", "pdate", Today));
+        Assert.Contains("公司计划添加成功", Get("application/saleplan.aspx", "action", "person", "mid", "1", "oper", "padd", "pid", "1", "pnum", "40", "pdate", Today));
+        Assert.Contains("公司计划添加成功", Get("application/saleplan.aspx", "action", "person", "mid", "1", "oper", "pdetail", "pid", "1", "pnum", "100", "pdate", Today));
+        Assert.Contains("月份总计划已经存在", Get("application/saleplan.aspx", "action", "person", "mid", "1", "oper", "pdetail", "pid", "1", "pnum", "100", "pdate", Today));
         // A cell is written, then changed; its column is the month + 1.
         string column = (Month + 1).ToString();
         Assert.Contains("个人计划修改成功", Get("application/saleplan.aspx", "action", "cell", "rowid", "2", "mid", "1", "icol", column, "value", "60"));
@@ -96,16 +96,22 @@ public class SalesPlansChartsTests
         Assert.Contains(Row("1", "涤纶长丝", Month, "40.00"), grid);
         Assert.Contains(Row("-1", "总计划", Month, "90.00"), grid);
         Assert.Equal("70.00", site.Query("select personplan_num from PersonPlan where product_id=2"));
+        // Another manager's plans for the same product and month are that manager's own.
+        Assert.Contains("公司计划添加成功", Get("application/saleplan.aspx", "action", "person", "mid", "2", "oper", "padd", "pid", "1", "pnum", "30", "pdate", Today));
+        Assert.Contains("公司计划添加成功", Get("application/saleplan.aspx", "action", "person", "mid", "2", "oper", "pdetail", "pid", "1", "pnum", "80", "pdate", Today));
+        Assert.Equal("1\n2", site.Query("select manager_id from PersonPlan where product_id=1 order by manager_id"));
+        Assert.Equal("80.00", site.Query("select personallplan_num from PersonallPlan where manager_id=2"));
+        Assert.Contains("result :\"0\"", Get("application/saleplan.aspx", "action", "cdel", "rowid", "999999"));
     }
 
     [Fact]
     public void ABackupThenAChangeThenARestoreGivesTheDatabaseBack()
     {
-        Assert.Equal("true", Get("application/backupdata.aspx", "type", "backupdata", "uid", "1", "remark", "夜间"));
+        Assert.Equal("true", Get("application/backupdata.aspx", "type", "backupdata", "uid", "1", "remark", "夜&间"));
         string taken = site.Query("select date_format(max(backupdate), '%Y-%m-%d %H:%i:%s') from backupinfo where backuptype='备份'");
         Assert.True(File.Exists(Path.Combine(Site.Root, "src", "backup", DateTime.Parse(taken).ToString("yyyyMMddHHmmss") + ".bak")));
-        Assert.Contains("<cell>备份</cell><cell>1</cell><cell>admin</cell><cell>夜间</cell>", Get("application/backupdata.aspx", "type", "getallbackup", "page", "1", "rows", "10"));
-        Assert.Contains("<cell>夜间</cell>", Get("application/backupdata.aspx", "type", "getbackupbydate", "backupDate", Today, "page", "1", "rows", "10"));
+        Assert.Contains("<cell>备份</cell><cell>1</cell><cell>admin</cell><cell>夜&amp;间</cell>", Get("application/backupdata.aspx", "type", "getallbackup", "page", "1", "rows", "10"));
+        Assert.Contains("<cell>夜&amp;间</cell>", Get("application/backupdata.aspx", "type", "getbackupbydate", "backupDate", Today, "page", "1", "rows", "10"));
         Assert.Contains("无数据", Get("application/backupdata.aspx", "type", "getbackupbydate", "backupDate", "2001-01-01", "page", "1", "rows", "10"));
 
         site.Query("update Product set product_name='改过' where product_id=1");
@@ -120,6 +126,7 @@ public class SalesPlansChartsTests
     {
         Sales();
         site.Query("insert into CompanyPlan (product_id, companyplan_num, companyplan_year) values (1, 300, curdate());");
+        var images = new System.Collections.Generic.List<string>();
         foreach (string page in new[] { "compmanagerchart.aspx?type=comp&mid=0&begin=" + Today + "&end=" + Today,
             "comptimechart.aspx?type=comptime&mid=0&begin=" + DateTime.Today.AddYears(-1).ToString("yyyy-MM-dd") + "&end=" + Today,
             "monthchart.aspx?type=month&mid=0&title=cboard", "monthchart.aspx?type=month&mid=1&title=pboard",
@@ -127,6 +134,9 @@ public class SalesPlansChartsTests
         {
             Match img = Regex.Match(site.Get("pages/" + page), "<img src='\\.\\./(application/temp/\\w+\\.jpg)'");
             Assert.True(img.Success, page);
+            // Each request gets an image of its own, however close together the requests come.
+            Assert.DoesNotContain(img.Groups[1].Value, images);
+            images.Add(img.Groups[1].Value);
             using (var image = new Bitmap(new MemoryStream(site.Http.GetByteArrayAsync(img.Groups[1].Value).Result)))
             {
                 // Bars, lines or slices in colour on the white ground.
@@ -140,5 +150,14 @@ public class SalesPlansChartsTests
                 Assert.True(coloured > 100, page);
             }
         }
+    }
+
+    [Fact]
+    public void SeriesKeepTheChartsColoursWhenNoColoursAreConfigured()
+    {
+        var series = new dotnetCHARTING.SeriesCollection { new dotnetCHARTING.Series() };
+        var colours = new BRAVONIA.application.dotnetCHARTINGManagement();
+        colours.SetSeriesColor(series);
+        Assert.Same(series, colours.SetSeriesColor(series));
     }
 }

@@ -33,6 +33,13 @@ public sealed class Site
     {
         Run("start.sh");
         Run("load.sh", "bravonia");
+        SignIn("admin", "admin");
+    }
+
+    /// <summary>Signs in; the pages then take the user and what the user may see from the session.</summary>
+    public void SignIn(string user, string password)
+    {
+        Assert.StartsWith("{result :\"1\"", Get("application/login.aspx?action=login&username=" + user + "&password=" + password));
     }
 
     public string Get(string path)

@@ -76,12 +76,19 @@ public class UsersAndDictionariesTests
         Assert.Contains("计划保存成功", site.Get("application/moduledivision.aspx?action=save&uid=2&list=,1,2,5&pvis=1"));
         Assert.Equal("1\n2\n5", site.Query("select module_id from power where user_id=2 order by module_id"));
         Assert.Equal("1", site.Query("select userpower from userinfo where user_id=2"));
+        // Saving the same modules again changes only the visibility, and that is a success too.
+        Assert.Contains("result :\"1\",returnval :\"计划保存成功", site.Get("application/moduledivision.aspx?action=save&uid=2&list=,1,2,5&pvis=1"));
 
         Assert.Contains("保存成功", site.Get("application/moduledivision.aspx?action=user&uid=0&oper=add&uname=wangwu&psw=pw"));
         string id = site.Query("select user_id from userinfo where username='wangwu'");
         Assert.Contains("result :\"0\"", site.Get("application/moduledivision.aspx?action=user&uid=0&oper=add&uname=wangwu&psw=pw"));
         site.Get("application/moduledivision.aspx?action=user&uid=" + id + "&oper=edit&uname=wangwu2&psw=pw2");
-        Assert.Equal("wangwu2\tpw2", site.Query("select username, password from userinfo where user_id=" + id));
+        // Only a salted hash of the password is stored, and the user signs in with the password.
+        Assert.Equal("wangwu2", site.Query("select username from userinfo where user_id=" + id));
+        Assert.DoesNotContain("pw2", site.Query("select password from userinfo where user_id=" + id));
+        Assert.StartsWith("{result :\"0\"", site.Get("application/login.aspx?action=login&username=wangwu2&password=pw"));
+        site.SignIn("wangwu2", "pw2");
+        site.SignIn("admin", "admin");
         site.Get("application/moduledivision.aspx?action=del&uid=" + id);
         Assert.Equal("-1", site.Query("select user_delete from userinfo where user_id=" + id));
     }
@@ -97,6 +104,8 @@ public class UsersAndDictionariesTests
         Assert.Equal("{ c0:'王经理',c1:'M001',c2:'2020-03-01',c3:'杭州市西湖区',c4:'330100198001010011',c5:'13800000001',c6:'华东',c7:''}", site.Get(page + "type=manager&id=1&action="));
         Assert.Contains("<cell>宁波市</cell>", site.Get(page + "type=area&id=1&action="));
         Assert.Equal("{ c0:'A级',c1:'500000.00',c2:'300.00'}", site.Get(page + "type=level&id=1&action="));
+        // The tree root and deleted records have no row: the object is empty.
+        Assert.Equal("{ }", site.Get(page + "type=level&id=0&action="));
         Assert.Equal("{ c0:'限期合同',c1:'1',c2:'到期失效'}", site.Get(page + "type=contractType&id=5&action="));
 
         var cases = new[]

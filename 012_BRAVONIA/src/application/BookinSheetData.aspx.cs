@@ -5,6 +5,7 @@ namespace BRAVONIA.application
     using System.Data;
     using System.Data.SqlClient;
     using System.Globalization;
+    using System.Security;
     using System.Web.UI;
 
     public class BookinSheetData : Page
@@ -25,9 +26,10 @@ namespace BRAVONIA.application
                     }
                     else
                     {
-                        if (Request.QueryString["vis"] == "0")
+                        // Whose orders are listed comes from the signed-in user, not from the request.
+                        if (Convert.ToString(Session["uservis"]) != "1")
                         {
-                            conditions = conditions + " and user_id=" + SqlNumber(Request.QueryString["uid"].Trim());
+                            conditions = conditions + " and user_id=" + SqlNumber(Convert.ToString(Session["userid"]));
                         }
                         if (Request.QueryString["order_valid"].ToString() == "0")
                         {
@@ -79,7 +81,7 @@ namespace BRAVONIA.application
                 }
                 case "addsheet":
                 {
-                    this.addsheet(Request.QueryString["uid"].ToString().Trim());
+                    this.addsheet(Convert.ToString(Session["userid"]));
                     break;
                 }
                 case "getcustomerinfo":
@@ -137,9 +139,9 @@ namespace BRAVONIA.application
 				" and (order_date between ''" + Request.QueryString["orderdate"].ToString().Replace("'", "''''") + 
 				"'' and ''" + endorderdate.ToString("yyyy-MM-dd") + "'')";
 
-			if (Request.QueryString["vis"] == "0")
+			if (Convert.ToString(Session["uservis"]) != "1")
 			{
-				conditions =conditions + " and user_id=" + SqlNumber(Request.QueryString["uid"].Trim());	
+				conditions =conditions + " and user_id=" + SqlNumber(Convert.ToString(Session["userid"]));	
 			}
 			getBookinSheet(conditions);	
 		}
@@ -202,7 +204,10 @@ namespace BRAVONIA.application
 				{
 					if (tableresult.Rows[0]["order_valid"].ToString().Trim() == "1")
 					{
-						if ((hadCount - orderWeightOld + newweight) <= customMaxOrderNum)
+						// An order over its quota is not in hadCount, so all of its own lines are added.
+						decimal orderWeight = System.Convert.ToDecimal(SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString, CommandType.Text,
+							"select sum(product_weight) from OrderDetail where orderlist_id=@id", new SqlParameter("@id", currentvalidid)));
+						if ((hadCount + orderWeight - orderWeightOld + newweight) <= customMaxOrderNum)
 						{
 							strUpdate = strUpdate + ";update orderlist set order_valid=0,order_proval=0 where order_id=" + currentvalidid;
 							info = "provalno";
@@ -465,31 +470,46 @@ namespace BRAVONIA.application
 						{
 							//写入表二
 							string strinertdetail = "";
+							int iaffects = 0;
 						
 								
-							for(i=0;i<cotainerbody.Length;i++)
+							// The order is stored only with its lines: without any, or when they fail, it is removed again.
+							try
 							{
-								if (cotainerbody[i].Length > 0)
+								for(i=0;i<cotainerbody.Length;i++)
 								{
-									string[] sub = cotainerbody[i].Split('#');
-									if (sub.Length > 8)
+									if (cotainerbody[i].Length > 0)
 									{
-										strinertdetail += "insert into orderdetail(product_id,product_size,product_color,"+
-											"product_weight,product_price,product_saleprice," + 
-											"product_uses,remark,orderlist_id,product_workshop) values("+
-											SqlNumber(sub[0]) + ",'" + 
-											sub[1].Replace("'","''").Replace(",","，") + "','" +  
-											sub[2].Replace("'","''").Replace(",","，") + "'," + SqlNumber(sub[3]) +
-											"," + SqlNumber(sub[4]) + "," +  SqlNumber(sub[5]) + ",'" + 
-											sub[7].Replace("'","''").Replace(",","，") + "','" +   
-											sub[8].Replace("'","''").Replace(",","，") + "'," + orderlistid.ToString() + "," +
-											SqlNumber(sub[6]) + ");";
-									}
-								}					
+										string[] sub = cotainerbody[i].Split('#');
+										if (sub.Length > 8)
+										{
+											strinertdetail += "insert into orderdetail(product_id,product_size,product_color,"+
+												"product_weight,product_price,product_saleprice," + 
+												"product_uses,remark,orderlist_id,product_workshop) values("+
+												SqlNumber(sub[0]) + ",'" + 
+												sub[1].Replace("'","''").Replace(",","，") + "','" +  
+												sub[2].Replace("'","''").Replace(",","，") + "'," + SqlNumber(sub[3]) +
+												"," + SqlNumber(sub[4]) + "," +  SqlNumber(sub[5]) + ",'" + 
+												sub[7].Replace("'","''").Replace(",","，") + "','" +   
+												sub[8].Replace("'","''").Replace(",","，") + "'," + orderlistid.ToString() + "," +
+												SqlNumber(sub[6]) + ");";
+										}
+									}					
+								}
+								if (strinertdetail.Length > 0)
+								{
+									iaffects = SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strinertdetail);
+								}
+							}
+							finally
+							{
+								if (iaffects == 0)
+								{
+									SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, "delete from orderlist where order_id=@id", new SqlParameter("@id", orderlistid));
+								}
 							}
 							if (strinertdetail.Length > 0)
 							{
-								int iaffects = SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strinertdetail);
 								if (iaffects > 0)
 								{
 									this.Response.Write("true");
@@ -622,16 +642,16 @@ namespace BRAVONIA.application
 						xmlstring = xmlstring + "<row id=\"" + table.Rows[i]["orderdetail_id"].ToString() + "\">";
 						xmlstring = xmlstring + "<cell>" + table.Rows[i]["orderdetail_id"].ToString() + "</cell>";
 						xmlstring = xmlstring + "<cell>" + table.Rows[i]["product_id"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" +  table.Rows[i]["product_name"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" +  table.Rows[i]["product_size"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" +  table.Rows[i]["product_color"].ToString() + "</cell>";
+						xmlstring = xmlstring + "<cell>" +  SecurityElement.Escape(table.Rows[i]["product_name"].ToString()) + "</cell>";
+						xmlstring = xmlstring + "<cell>" +  SecurityElement.Escape(table.Rows[i]["product_size"].ToString()) + "</cell>";
+						xmlstring = xmlstring + "<cell>" +  SecurityElement.Escape(table.Rows[i]["product_color"].ToString()) + "</cell>";
 						xmlstring = xmlstring + "<cell>" +  table.Rows[i]["product_weight"].ToString() + "</cell>";
 						xmlstring = xmlstring + "<cell>" + Dictionary.Precision(table.Rows[i]["product_price"].ToString()) + "</cell>";
 						xmlstring = xmlstring + "<cell>" + Dictionary.Precision(table.Rows[i]["product_saleprice"].ToString()) + "</cell>";
 						xmlstring = xmlstring + "<cell>" + table.Rows[i]["product_workshop"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" + table.Rows[i]["f_name"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" + table.Rows[i]["product_uses"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" + table.Rows[i]["remark"].ToString() + "</cell></row>";
+						xmlstring = xmlstring + "<cell>" + SecurityElement.Escape(table.Rows[i]["f_name"].ToString()) + "</cell>";
+						xmlstring = xmlstring + "<cell>" + SecurityElement.Escape(table.Rows[i]["product_uses"].ToString()) + "</cell>";
+						xmlstring = xmlstring + "<cell>" + SecurityElement.Escape(table.Rows[i]["remark"].ToString()) + "</cell></row>";
 					}
 					xmlstring = xmlstring + "</rows>";
 					this.Response.Write(xmlstring);
@@ -687,8 +707,8 @@ namespace BRAVONIA.application
 						xmlstring = xmlstring + "<cell>" + table.Rows[i]["order_id"].ToString() + "</cell>";						
 						xmlstring = xmlstring + "<cell>" + this.convertdate(table.Rows[i]["receive_date"].ToString()) + "</cell>";
 						xmlstring = xmlstring + "<cell>" + table.Rows[i]["custom_id"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" +  table.Rows[i]["custom_no"].ToString() + "</cell>";
-						xmlstring = xmlstring + "<cell>" +  table.Rows[i]["custom_name"].ToString() + "</cell>";
+						xmlstring = xmlstring + "<cell>" +  SecurityElement.Escape(table.Rows[i]["custom_no"].ToString()) + "</cell>";
+						xmlstring = xmlstring + "<cell>" +  SecurityElement.Escape(table.Rows[i]["custom_name"].ToString()) + "</cell>";
 						string strkp = "K";
 						if (table.Rows[i]["order_kp"].ToString() == "0")
 						{

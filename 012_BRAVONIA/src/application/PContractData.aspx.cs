@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
+using System.Security;
 using System.Web;
 using System.Web.Security;
 using System.Web.UI;
@@ -91,7 +92,7 @@ namespace BRAVONIA.application
         {
             string sql = "select c.contract_id,contracttype_id,c.contract_no,custom_name,contract_date,contract_validate,contract_text,"
                + "haveContract,tip_date,isactive,restriction_id,maxmoney from contract as c,custom as g where c.custom_id=g.custom_id"
-               + " and isactive=1 and datediff(day,contract_validate,getdate())>0 and custom_name like ''%" + Request.QueryString["customname"].Trim().Replace("'", "''''") + "%''";
+               + " and isactive=1 and datediff(day,contract_validate,getdate())<=0 and custom_name like ''%" + Request.QueryString["customname"].Trim().Replace("'", "''''") + "%''";
             getdata(sql);
         }
         #endregion
@@ -105,7 +106,7 @@ namespace BRAVONIA.application
         {
             string sql = "select c.contract_id,contracttype_id,c.contract_no,custom_name,contract_date,contract_validate,contract_text,"
                + "haveContract,tip_date,isactive,restriction_id,maxmoney from contract as c,custom as g where c.custom_id=g.custom_id"
-               + " and isactive=1 and datediff(day,contract_validate,getdate())>0";
+               + " and isactive=1 and datediff(day,contract_validate,getdate())<=0";
             getdata(sql);
         }
         #endregion
@@ -440,11 +441,11 @@ namespace BRAVONIA.application
 
                     xml = xml + "<cell>" + rows.Rows[index]["contracttype_id"].ToString().Trim() + "</cell>";
 
-                    xml = xml + "<cell>" + rows.Rows[index]["contract_no"].ToString().Trim() + "</cell>";
-                    xml = xml + "<cell>" + rows.Rows[index]["custom_name"].ToString().Trim() + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index]["contract_no"].ToString().Trim()) + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index]["custom_name"].ToString().Trim()) + "</cell>";
                     xml = xml + "<cell>" + convertdate(rows.Rows[index]["contract_date"].ToString().Trim()) + "</cell>";
                     xml = xml + "<cell>" + convertdate(rows.Rows[index]["contract_validate"].ToString().Trim()) + "</cell>";
-                    xml = xml + "<cell>" + rows.Rows[index]["contract_text"].ToString().Trim() + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index]["contract_text"].ToString().Trim()) + "</cell>";
                     string havestr = "正式合同";
                     if (rows.Rows[index]["haveContract"].ToString().Trim() == "0")
                     {

@@ -114,12 +114,12 @@ namespace BRAVONIA.application
             {
                 strresult = strresult + "{data1:\"" + convertdate(dt.Rows[i][0].ToString().Trim()) + "\",";
                 strresult = strresult + "data2:\"" + convertdate(dt.Rows[i][1].ToString().Trim()) + "\",";
-                strresult = strresult + "data3:\"" + dt.Rows[i][2].ToString().Trim() + "\",";
-                strresult = strresult + "data4:\"" + dt.Rows[i][3].ToString().Trim() + "\",";
-                strresult = strresult + "data5:\"" + dt.Rows[i][4].ToString().Trim() + "\",";
-                strresult = strresult + "data6:\"" + dt.Rows[i][5].ToString().Trim() + "\",";
-                strresult = strresult + "data7:\"" + dt.Rows[i][6].ToString().Trim() + "\",";
-                strresult = strresult + "data8:\"" + dt.Rows[i][7].ToString().Trim() + "\",";
+                strresult = strresult + "data3:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][2].ToString().Trim()) + "\",";
+                strresult = strresult + "data4:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][3].ToString().Trim()) + "\",";
+                strresult = strresult + "data5:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][4].ToString().Trim()) + "\",";
+                strresult = strresult + "data6:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][5].ToString().Trim()) + "\",";
+                strresult = strresult + "data7:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][6].ToString().Trim()) + "\",";
+                strresult = strresult + "data8:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][7].ToString().Trim()) + "\",";
                 strresult = strresult + "data9:\"" + Dictionary.Precision(dt.Rows[i][8].ToString().Trim()) + "\",";
                 strresult = strresult + "data10:\"" + Dictionary.Precision(dt.Rows[i][9].ToString().Trim()) + "\",";
                 checkk = string.Empty;
@@ -128,9 +128,9 @@ namespace BRAVONIA.application
                 else
                 { checkk = "K"; }
                 strresult = strresult + "data11:\"" + checkk + "\",";
-                strresult = strresult + "data12:\"" + dt.Rows[i][11].ToString().Trim() + "\",";
+                strresult = strresult + "data12:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][11].ToString().Trim()) + "\",";
 
-                strresult = strresult + "data13:\"" + dt.Rows[i][12].ToString().Trim() + "\"";
+                strresult = strresult + "data13:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][12].ToString().Trim()) + "\"";
                 strresult = strresult + "},";
             }
             strresult = strresult.TrimEnd(',');

@@ -103,7 +103,7 @@ namespace BRAVONIA.application
                 sumpaymoney1 = sumpaymoney1 + Convert.ToDouble(dt.Rows[ik]["lastsumpaymoney"].ToString());
                 sumpaymoney2 = sumpaymoney2 + Convert.ToDouble(dt.Rows[ik]["thissumpaymoney"].ToString());
                 strresult = strresult + "{data1:\"" + (ik + 1).ToString() + "\",";
-                strresult = strresult + "data2:\"" + dt.Rows[ik]["custom_name"].ToString() + "\",";
+                strresult = strresult + "data2:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[ik]["custom_name"].ToString()) + "\",";
                 strresult = strresult + "data3:\"" + Dictionary.Precision(dt.Rows[ik]["lastarrearage_money"].ToString()) + "\",";
                 strresult = strresult + "data4:\"" + dt.Rows[ik]["thismonthweight"].ToString() + "\",";
                 strresult = strresult + "data5:\"" + Dictionary.Precision(dt.Rows[ik]["thismonthbalance"].ToString()) + "\",";

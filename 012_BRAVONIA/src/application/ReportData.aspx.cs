@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Security;
 using System.Linq;
 using System.Web;
 using System.Web.Security;
@@ -124,7 +125,7 @@ namespace BRAVONIA.application
                     __thissumpaymoney = __thissumpaymoney + Convert.ToDouble(dt.Rows[i]["thissumpaymoney"].ToString());
                     result = result + "<row id=\"" + dt.Rows[i]["custom_id"].ToString() + "\">";
                     result = result + "<cell>" + (i + 1).ToString() + "</cell>";
-                    result = result + "<cell>" + dt.Rows[i]["custom_name"].ToString() + "</cell>";
+                    result = result + "<cell>" + SecurityElement.Escape(dt.Rows[i]["custom_name"].ToString()) + "</cell>";
 
                     result = result + "<cell>" + Dictionary.Precision(dt.Rows[i]["lastarrearage_money"].ToString()) + "</cell>";
                     result = result + "<cell>" + dt.Rows[i]["thismonthweight"].ToString() + "</cell>";

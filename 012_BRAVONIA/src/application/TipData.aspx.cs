@@ -5,6 +5,7 @@ using System.Web;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Data;
+using System.Security;
 using System.Data.SqlClient;
 
 
@@ -150,7 +151,7 @@ namespace BRAVONIA.application
                     {
                         tip = "每月" + dt.Rows[0]["tip_date"].ToString().Trim() + "号的前两天提醒";
                     }
-                    string resultstr = "{flag:'true',contractnum:'" + dt.Rows[0]["contract_no"].ToString() + "',contracttext:'" + dt.Rows[0]["contract_text"].ToString() + "',contracttype:'" + dt.Rows[0]["contracttype_name"].ToString() + "',tip:'" + tip + "',activedate:'" + dt.Rows[0]["contract_validate"].ToString().Split(' ')[0] + "'}";
+                    string resultstr = "{flag:'true',contractnum:'" + HttpUtility.JavaScriptStringEncode(dt.Rows[0]["contract_no"].ToString()) + "',contracttext:'" + HttpUtility.JavaScriptStringEncode(dt.Rows[0]["contract_text"].ToString()) + "',contracttype:'" + HttpUtility.JavaScriptStringEncode(dt.Rows[0]["contracttype_name"].ToString()) + "',tip:'" + tip + "',activedate:'" + dt.Rows[0]["contract_validate"].ToString().Split(' ')[0] + "'}";
                     Response.Write(resultstr);
                 }
                 else {
@@ -216,9 +217,9 @@ namespace BRAVONIA.application
                             "<cell>" + dt.Rows[i]["custom_id"].ToString() + "</cell>" +
                             "<cell>" + dt.Rows[i]["contracttype_id"].ToString() + "</cell>" +
                             "<cell>" + dt.Rows[i]["contract_id"].ToString() + "</cell>" +
-                            "<cell>" + dt.Rows[i]["custom_name"].ToString() + "</cell>" +
+                            "<cell>" + SecurityElement.Escape(dt.Rows[i]["custom_name"].ToString()) + "</cell>" +
                             "<cell>" + Dictionary.Precision(dt.Rows[i]["arrearage_money"].ToString()) + "</cell>" +
-                            "<cell>" + dt.Rows[i]["custom_tele"].ToString() + "</cell>" +
+                            "<cell>" + SecurityElement.Escape(dt.Rows[i]["custom_tele"].ToString()) + "</cell>" +
                             "<cell>" + dt.Rows[i]["tipdate"].ToString().Insert(4,"-").Insert(7,"-") + "</cell>" +
                             "<cell>" + Dictionary.Precision(dt.Rows[i]["maxmoney"].ToString()) + "</cell>" +
                             "<cell>" + dt.Rows[i]["days"].ToString() + "</cell>" +

@@ -24,8 +24,13 @@ namespace BRAVONIA.application
             {
                 case "getallbackup": getallbackup(); break;
                 case "getbackupbydate": getbackupbydate(); break;
-                case "restoredata": restoredata(Request.QueryString["uid"].ToString().Trim()); break;
-                case "backupdata": backupdatas(Request.QueryString["uid"].ToString().Trim()); break;
+                // The operator is the signed-in user; only a user who sees all data may restore it.
+                case "restoredata":
+                    if (Convert.ToString(Session["uservis"]) == "1") restoredata(Session["userid"].ToString()); else Response.Write("false");
+                    break;
+                case "backupdata":
+                    if (Session["userid"] != null) backupdatas(Session["userid"].ToString()); else Response.Write("false");
+                    break;
             }
             Response.End();
         }
@@ -169,8 +174,8 @@ namespace BRAVONIA.application
                     dstrxml = dstrxml + "<cell>" + convertdate(dt_str.Rows[i]["backupdate"].ToString().Trim()) + "</cell>";
                     dstrxml = dstrxml + "<cell>" + dt_str.Rows[i]["backuptype"].ToString().Trim() + "</cell>";
                     dstrxml = dstrxml + "<cell>" + dt_str.Rows[i]["user_id"].ToString().Trim() + "</cell>";
-                    dstrxml = dstrxml + "<cell>" + dt_str.Rows[i]["username"].ToString().Trim() + "</cell>";
-                    dstrxml = dstrxml + "<cell>" + dt_str.Rows[i]["remark"].ToString().Trim() + "</cell>";
+                    dstrxml = dstrxml + "<cell>" + System.Security.SecurityElement.Escape(dt_str.Rows[i]["username"].ToString().Trim()) + "</cell>";
+                    dstrxml = dstrxml + "<cell>" + System.Security.SecurityElement.Escape(dt_str.Rows[i]["remark"].ToString().Trim()) + "</cell>";
                     dstrxml += "</row>";
                     i++;
                 }

@@ -112,7 +112,7 @@ private void getdictionary()
             strsql += "','" + pageindex.ToString() + "','" + pagecount.ToString() + "'";
             DataSet ds = new DBUnitity.DBConn().getDataSet(strsql);
             int ispage = Convert.ToInt32(ds.Tables[2].Rows[0][0].ToString());
-            string strreturn = "{\"page\":\"" + (pageindex - 1 <= 0 ? "1" : pageindex.ToString()) + "\",\"total\":" + Dictionary.getpage(ispage, pagecount) + ",\"records\":\"" + ds.Tables[1].Rows.Count.ToString() + "\",\"rows\":[";
+            string strreturn = "{\"page\":\"" + (pageindex - 1 <= 0 ? "1" : pageindex.ToString()) + "\",\"total\":" + Dictionary.getpage(ispage, pagecount) + ",\"records\":\"" + ispage.ToString() + "\",\"rows\":[";
             int i = 0;
             foreach (DataRow dr in ds.Tables[1].Rows)
             {
@@ -120,7 +120,7 @@ private void getdictionary()
                 {
                     strreturn += ",";
                 }
-                strreturn += "{\"id\":\"" + dr["custom_id"] + "\",\"cell\":[\"" + dr["custom_id"] + "\",\"" + dr["custom_no"] + "\",\"" + dr["custom_name"] + "\",\"" + dr["f_Pid"] + "\",\"" + dr["f_Pname"] + "\",\"" + dr["custom_city"] + "\",\"" + dr["f_Cname"] + "\",\"" + dr["custom_moblie"] + "\",\"" + dr["custom_tele"] + "\",\"" + dr["custom_fax"] + "\",\"" + dr["custom_contactor"] + "\",\"" + dr["custom_address"] + "\",\"" + dr["custom_busaddress"] + "\",\"" + dr["custom_mailaddress"] + "\",\"" + dr["manager_id"] + "\",\"" + dr["custom_level"] + "\",\"" + dr["f_lname"] + "\",\"" + dr["max_ordernum"] + "\"]}";
+                strreturn += "{\"id\":\"" + dr["custom_id"] + "\",\"cell\":[\"" + dr["custom_id"] + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_no"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_name"].ToString()) + "\",\"" + dr["f_Pid"] + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["f_Pname"].ToString()) + "\",\"" + dr["custom_city"] + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["f_Cname"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_moblie"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_tele"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_fax"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_contactor"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_address"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_busaddress"].ToString()) + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_mailaddress"].ToString()) + "\",\"" + dr["manager_id"] + "\",\"" + dr["custom_level"] + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["f_lname"].ToString()) + "\",\"" + dr["max_ordernum"] + "\"]}";
                 i++;
             }
             strreturn += "]}";

@@ -61,7 +61,7 @@ namespace BRAVONIA.application
                 strwhere = " Where datediff(day,a.deliver_date,'" + sqlstr(begin) + "')=0";
                 if (kp != "-1")
                 {
-                    strwhere += " and order_kp=" + sqlnum(kp);
+                    strwhere += " and order_kpid=" + sqlnum(kp);
                     if (workshop != "-1")
                     {
                         strwhere += " and deliver_workshop=" + sqlnum(workshop);

@@ -5,6 +5,7 @@ using System.Text;
 using System.Data;
 using DBUnitity;
 using System.Data.SqlClient;
+using System.Security.Cryptography;
 
 
 namespace BRAVONIA.application
@@ -135,6 +136,25 @@ namespace BRAVONIA.application
                 pages++;
             }
             return pages.ToString();
+        }
+
+        /// <summary>
+        /// A password as userinfo stores it: a random salt and the PBKDF2 hash of the password, in Base64.
+        /// </summary>
+        public static string HashPassword(string password)
+        {
+            byte[] salt = new byte[16];
+            using (RandomNumberGenerator random = RandomNumberGenerator.Create())
+            {
+                random.GetBytes(salt);
+            }
+            return Convert.ToBase64String(salt) + ":" + Convert.ToBase64String(new Rfc2898DeriveBytes(password, salt, 10000).GetBytes(20));
+        }
+
+        public static bool CheckPassword(string password, string stored)
+        {
+            string[] parts = stored.Split(':');
+            return parts.Length == 2 && Convert.ToBase64String(new Rfc2898DeriveBytes(password, Convert.FromBase64String(parts[0]), 10000).GetBytes(20)) == parts[1];
         }
 
         public static string Precision(string number)

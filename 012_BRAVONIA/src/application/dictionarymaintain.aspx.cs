@@ -1358,14 +1358,14 @@ namespace BRAVONIA.application
         /// Builds a one-row object literal whose keys are positional (c0, c1, ...), so a caller
         /// reads fields by SELECT column order, not by name. Reordering or inserting a column in
         /// any caller's SELECT shifts every later key. Only the first row is read. With no rows,
-        /// dt.Rows[0] throws instead of returning an empty object.
+        /// such as the tree root id 0, the object is empty.
         /// </summary>
         public static string GetDic(string sqlstr)
         {
             string result = "";
             DataTable dt = SQLHelper.Query(SQLHelper.txtConnecttionString, sqlstr).Tables[0];
             result = "{ ";
-            for (int i = 0; i < dt.Columns.Count; i++)
+            for (int i = 0; dt.Rows.Count > 0 && i < dt.Columns.Count; i++)
             {
                 // JavaScriptStringEncode escapes quotes and backslashes, so a value such as
                 // O'Brien stays inside the single-quoted literal. Example output for two columns:

@@ -25,7 +25,8 @@ namespace BRAVONIA.application
             //Random colorIndex
             long tick = System.DateTime.Now.Ticks;
             System.Random ran = new Random(((int)(tick & 0xffffffffL)) | ((int)(tick >> 32)));
-            for (int i = 0; i < sc.Count; i++)
+            // Without configured colors the series keep the chart's own.
+            for (int i = 0; colorList.Count > 0 && i < sc.Count; i++)
             {
                 switch (colorMode)
                 {
@@ -42,11 +43,12 @@ namespace BRAVONIA.application
         private void GetConfig()
         {
             string aMode = System.Configuration.ConfigurationSettings.AppSettings["dotnetCHARTINGColorMode"];
-            if (aMode.ToLower().Equals(ColorMode.Random.ToString().ToLower()))
+            if (aMode != null && aMode.ToLower().Equals(ColorMode.Random.ToString().ToLower()))
                 colorMode = ColorMode.Random;
 
-            string aColors = System.Configuration.ConfigurationSettings.AppSettings["dotnetCHARTINGColors"];
-            string[] singleColors = aColors.Split(';');
+            string aColors = System.Configuration.ConfigurationSettings.AppSettings["dotnetCHARTINGColors"] ?? string.Empty;
+            string[] singleColors = aColors.Split(new char[] { ';' }, StringSplitOptions.RemoveEmptyEntries);
+            colorList.Clear();
             foreach (string color in singleColors)
             {
                 colorList.Add(Color.FromArgb(Convert.ToInt32(color.Split(',')[0]), Convert.ToInt32(color.Split(',')[1]), Convert.ToInt32(color.Split(',')[2])));

@@ -58,7 +58,10 @@ namespace BRAVONIA.application
                 }
                 string phyFileName = Path.GetFullPath(Path.Combine(baseDir, saveFile));
 
-                if (saveFile.Length == 0 || !phyFileName.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) || phyFileName.Length <= baseDir.Length)
+                // Only the workbooks that the import reads are stored.
+                string extension = Path.GetExtension(saveFile).ToLowerInvariant();
+                if (saveFile.Length == 0 || !phyFileName.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) || phyFileName.Length <= baseDir.Length
+                    || (extension != ".xls" && extension != ".xlsx"))
                 {
                     Response.Redirect("../pages/import.htm");
                     return;

@@ -50,13 +50,14 @@ namespace BRAVONIA.application
 
             DataSet ds = dbconn.getDataSet(sql);
 
-            sql = "select user_id ,userpower from userinfo where username='" + username.Replace("'", "''") + "'and  password='" + password.Replace("'", "''") + "'  and user_delete>=0";
+            sql = "select user_id ,userpower, password from userinfo where username='" + username.Replace("'", "''") + "'  and user_delete>=0";
 
             DataSet ds_info = dbconn.getDataSet(sql);
 
             if (ds.Tables[0].Rows.Count > 0)
             {
-                if (ds_info.Tables[0].Rows.Count > 0)
+                // Only a hash of the password is stored, so it is checked here and not in the query.
+                if (ds_info.Tables[0].Rows.Count > 0 && Dictionary.CheckPassword(password, ds_info.Tables[0].Rows[0]["password"].ToString()))
                 {
                     string user_id = ds_info.Tables[0].Rows[0]["user_id"].ToString();
                     string userpower = ds_info.Tables[0].Rows[0]["userpower"].ToString();

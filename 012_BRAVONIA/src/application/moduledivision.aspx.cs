@@ -139,9 +139,7 @@ namespace BRAVONIA.application
             String containstr = "0";
             String[] parrary = plist.Split(',');
             sql = "update userinfo set userpower=" + sqlnum(pvis) + " where user_id=" + sqlnum(userid);
-            new DBConn().Update(sql);
-            
-            int resultval = 0;
+            int resultval = new DBConn().Update(sql);
             sql = "select module_id from power where user_id=" + sqlnum(userid);
             DataSet ds = new DBConn().getDataSet(sql);
             if (ds.Tables[0].Rows.Count > 0)
@@ -197,7 +195,7 @@ namespace BRAVONIA.application
             }
             else
             {
-                return "{result :\"1\",returnval :\"计划保存失败\"}";
+                return "{result :\"0\",returnval :\"计划保存失败\"}";
             }
         }
 
@@ -227,12 +225,12 @@ namespace BRAVONIA.application
             {
                 if (oper == "add")
                 {
-                    sql = "insert into userinfo (username,password,userpower) values('" + sqlstr(uname) + "','" + sqlstr(psw) + "',0)";
+                    sql = "insert into userinfo (username,password,userpower) values('" + sqlstr(uname) + "','" + sqlstr(Dictionary.HashPassword(psw)) + "',0)";
                     ret = new DBConn().Insert(sql);
                 }
                 else
                 {
-                    sql = "update userinfo set username='" + sqlstr(uname) + "',password='" + sqlstr(psw) + "' where user_id=" + sqlnum(userid);
+                    sql = "update userinfo set username='" + sqlstr(uname) + "',password='" + sqlstr(Dictionary.HashPassword(psw)) + "' where user_id=" + sqlnum(userid);
                     ret = new DBConn().Update(sql);
                 }
                 if (ret > 0)
@@ -241,7 +239,7 @@ namespace BRAVONIA.application
                 }
                 else
                 {
-                    return "{result :\"1\",returnval :\"用户信息保存失败\"}";
+                    return "{result :\"0\",returnval :\"用户信息保存失败\"}";
                 }            
             }
         }

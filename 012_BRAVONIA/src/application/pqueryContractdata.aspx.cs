@@ -110,10 +110,10 @@ namespace BRAVONIA.application
                 while (i < dt.Rows.Count)
                 {
                     //取得查询结果集    
-                    param += "{data1:\"" + dt.Rows[i][0].ToString().Trim() + "\","; //合同编号
-                    param += "data2:\"" + dt.Rows[i][1].ToString().Trim() + "\","; //客户名称
-                    param += "data3:\"" + dt.Rows[i][2].ToString().Trim() + "\","; //合同内容
-                    param += "data4:\"" + dt.Rows[i][3].ToString().Trim() + "\","; //合同类别
+                    param += "{data1:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][0].ToString().Trim()) + "\","; //合同编号
+                    param += "data2:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][1].ToString().Trim()) + "\","; //客户名称
+                    param += "data3:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][2].ToString().Trim()) + "\","; //合同内容
+                    param += "data4:\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i][3].ToString().Trim()) + "\","; //合同类别
 
                     string tip = "期限为" + dt.Rows[i][4].ToString().Trim() + "，提前两天提醒";
                     if (dt.Rows[i][3].ToString().Trim() != "限期合同")

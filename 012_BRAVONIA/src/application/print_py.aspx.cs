@@ -76,7 +76,7 @@ namespace BRAVONIA.application
                     for (j = 0; j < dt.Columns.Count; j++)
                     {
                         //保证编码为字符串
-                        result += "'data" + j.ToString() + "':'" + drw[j].ToString() + "&nbsp;',";
+                        result += "'data" + j.ToString() + "':'" + HttpUtility.JavaScriptStringEncode(drw[j].ToString()) + "&nbsp;',";
                     }
                     result = result.TrimEnd(',');
                     result += "},";
@@ -133,7 +133,7 @@ namespace BRAVONIA.application
                     {
                         if (Convert.ToDateTime(drw["deliver_date"]) > Convert.ToDateTime(dtPayment.Rows[ip]["payment_date"]))
                         {
-                            result += "{'data0':'" + dtPayment.Rows[ip]["payment_date"] + "','data1':'" + dtPayment.Rows[ip]["remark"] + "','data2':'&nbsp;','data3':'&nbsp;','data4':'&nbsp;','data5':'&nbsp;','data6':'&nbsp;','data7':'" + dtPayment.Rows[ip]["payment_money"] + "'},";
+                            result += "{'data0':'" + dtPayment.Rows[ip]["payment_date"] + "','data1':'" + HttpUtility.JavaScriptStringEncode(dtPayment.Rows[ip]["remark"].ToString()) + "','data2':'&nbsp;','data3':'&nbsp;','data4':'&nbsp;','data5':'&nbsp;','data6':'&nbsp;','data7':'" + dtPayment.Rows[ip]["payment_money"] + "'},";
                             ip++;
                             tt++;
                         }
@@ -143,7 +143,7 @@ namespace BRAVONIA.application
                         }
                     }
 
-                    result += "{'data0':'" + drw["deliver_date"] + "','data1':'" + drw["product_name"] + " " + drw["product_color"] + " " + drw["product_size"] + "','data2':'" + drw["deliver_weight"] + "','data3':'" + drw["product_saleprice"] + "','data4':'" + drw["price"] + "','data5':'&nbsp;','data6':'&nbsp;','data7':'&nbsp;'}";
+                    result += "{'data0':'" + drw["deliver_date"] + "','data1':'" + HttpUtility.JavaScriptStringEncode(drw["product_name"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(drw["product_color"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(drw["product_size"].ToString()) + "','data2':'" + drw["deliver_weight"] + "','data3':'" + drw["product_saleprice"] + "','data4':'" + drw["price"] + "','data5':'&nbsp;','data6':'&nbsp;','data7':'&nbsp;'}";
 
                     i++;
                     tt++;
@@ -159,7 +159,7 @@ namespace BRAVONIA.application
 
                     for (i = ip; i < dtPayment.Rows.Count; i++)
                     {
-                        result += "{'data0':'" + dtPayment.Rows[i]["payment_date"] + "','data1':'" + dtPayment.Rows[i]["remark"] + "','data2':'&nbsp;','data3':'&nbsp;','data4':'&nbsp;','data5':'&nbsp;','data6':'&nbsp;','data7':'" + dtPayment.Rows[i]["payment_money"] + "'}";
+                        result += "{'data0':'" + dtPayment.Rows[i]["payment_date"] + "','data1':'" + HttpUtility.JavaScriptStringEncode(dtPayment.Rows[i]["remark"].ToString()) + "','data2':'&nbsp;','data3':'&nbsp;','data4':'&nbsp;','data5':'&nbsp;','data6':'&nbsp;','data7':'" + dtPayment.Rows[i]["payment_money"] + "'}";
                         ip++;
                         tt++;
                         if (ip < dtPayment.Rows.Count)

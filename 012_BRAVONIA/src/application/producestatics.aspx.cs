@@ -23,16 +23,16 @@ namespace BRAVONIA.application
             switch (act)
             {
                 case "order":
-                    result = getorderlist(Request.Params["uid"].ToString(), Request.Params["vis"].ToString(), Request.Params["rows"].ToString(), Request.Params["page"].ToString());
+                    result = getorderlist(Convert.ToString(Session["userid"]), Convert.ToString(Session["uservis"]), Request.Params["rows"].ToString(), Request.Params["page"].ToString());
                     break;
                 case "sorder":
-                    result = getsorderlist(Request.Params["custom"].ToString(), Request.Params["model"].ToString(), Request.Params["uid"].ToString(), Request.Params["vis"].ToString(), Request.Params["rows"].ToString(), Request.Params["page"].ToString());
+                    result = getsorderlist(Request.Params["custom"].ToString(), Request.Params["model"].ToString(), Convert.ToString(Session["userid"]), Convert.ToString(Session["uservis"]), Request.Params["rows"].ToString(), Request.Params["page"].ToString());
                     break;
                 case "produce":
-                    result = getproducelist(Request.Params["uid"].ToString(), Request.Params["vis"].ToString(), Request.Params["rows"].ToString(), Request.Params["page"].ToString()); 
+                    result = getproducelist(Convert.ToString(Session["userid"]), Convert.ToString(Session["uservis"]), Request.Params["rows"].ToString(), Request.Params["page"].ToString()); 
                     break;
                 case "save":
-                    result = saveproduce(Request.Params["oper"].ToString(),Request.Params["userid"].ToString());
+                    result = saveproduce(Request.Params["oper"].ToString(), Convert.ToString(Session["userid"]));
                     break;
                 case "del":
                     result = delproduce();

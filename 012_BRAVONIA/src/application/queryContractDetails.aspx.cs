@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Security;
 using System.Linq;
 using System.Web;
 using System.Web.Security;
@@ -137,10 +138,10 @@ namespace BRAVONIA.application
                 {
                     xml = xml + "<row id=\"" + (index + 1).ToString().Trim() + "\">";
                     xml = xml + "<cell></cell>";
-                    xml = xml + "<cell>" + rows.Rows[index][0].ToString().Trim() + "</cell>";
-                    xml = xml + "<cell>" + rows.Rows[index][1].ToString().Trim() + "</cell>";
-                    xml = xml + "<cell>" + rows.Rows[index][2].ToString().Trim() + "</cell>";
-                    xml = xml + "<cell>" + rows.Rows[index][3].ToString().Trim() + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index][0].ToString().Trim()) + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index][1].ToString().Trim()) + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index][2].ToString().Trim()) + "</cell>";
+                    xml = xml + "<cell>" + SecurityElement.Escape(rows.Rows[index][3].ToString().Trim()) + "</cell>";
                     string str = "设置期限为" + rows.Rows[index][4].ToString().Trim() + "的前两天提醒";
                     if (rows.Rows[index][3].ToString().Trim() != "限期合同")
                     {

@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Security;
 using System.Linq;
 using System.Web;
 using System.Web.Security;
@@ -105,12 +106,12 @@ namespace BRAVONIA.application
                     str += "<cell>" + ((i + 1).ToString().Trim()) + "</cell>";
                     str += "<cell>" + convertdate(dt.Rows[i][0].ToString().Trim()) + "</cell>";
                     str += "<cell>" + convertdate(dt.Rows[i][1].ToString().Trim()) + "</cell>";
-                    str += "<cell>" + dt.Rows[i][2].ToString().Trim() + "</cell>";
-                    str += "<cell>" + dt.Rows[i][3].ToString().Trim() + "</cell>";
-                    str += "<cell>" + dt.Rows[i][4].ToString().Trim() + "</cell>";
-                    str += "<cell>" + dt.Rows[i][5].ToString().Trim() + "</cell>";
-                    str += "<cell>" + dt.Rows[i][6].ToString().Trim() + "</cell>";
-                    str += "<cell>" + dt.Rows[i][7].ToString().Trim() + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][2].ToString().Trim()) + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][3].ToString().Trim()) + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][4].ToString().Trim()) + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][5].ToString().Trim()) + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][6].ToString().Trim()) + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][7].ToString().Trim()) + "</cell>";
                     str += "<cell>" + Dictionary.Precision(dt.Rows[i][8].ToString().Trim()) + "</cell>";
                     str += "<cell>" + Dictionary.Precision(dt.Rows[i][9].ToString().Trim()) + "</cell>";
                     string s = string.Empty;
@@ -118,8 +119,8 @@ namespace BRAVONIA.application
                     // shows as K.
                     if (dt.Rows[i][10].ToString().Trim() == "0") { s = "B"; } else { s = "K"; }
                     str += "<cell>" + s + "</cell>";
-                    str += "<cell>" + dt.Rows[i][11].ToString().Trim() + "</cell>";
-                    str += "<cell>" + dt.Rows[i][12].ToString().Trim() + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][11].ToString().Trim()) + "</cell>";
+                    str += "<cell>" + SecurityElement.Escape(dt.Rows[i][12].ToString().Trim()) + "</cell>";
                     str += "</row>";
                     i++;
                 }

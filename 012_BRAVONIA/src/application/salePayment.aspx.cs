@@ -112,7 +112,7 @@ namespace BRAVONIA.application
                     if (Convert.ToDateTime(row["deliver_date"]) > Convert.ToDateTime(payTable.Rows[j]["payment_date"]))
                     {
                         rows += "{\"id\":\"" + m + "\",\"cell\":[\"" + payTable.Rows[j]["payment_id"] + "\",\"1\",\"" + payTable.Rows[j]["payment_date"] +
-                         "\",\"" + payTable.Rows[j]["remark"] + "\",\"\",\"\",\"\",\"\",\"\",\"\",\"" + payTable.Rows[j]["payment_money"] + "\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, payTable.Rows[j]["payment_date"].ToString())) + "\"]},";
+                         "\",\"" + HttpUtility.JavaScriptStringEncode(payTable.Rows[j]["remark"].ToString()) + "\",\"\",\"\",\"\",\"\",\"\",\"\",\"" + payTable.Rows[j]["payment_money"] + "\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, payTable.Rows[j]["payment_date"].ToString())) + "\"]},";
                         j++;
                         m++;
                     }
@@ -126,7 +126,7 @@ namespace BRAVONIA.application
                     if (Convert.ToDateTime(row["deliver_date"]) > Convert.ToDateTime(returnTable.Rows[k]["return_date"]))
                     {
                         rows += "{\"id\":\"" + m + "\",\"cell\":[\"" + returnTable.Rows[k]["detail_id"] + "\",\"-1\",\"" + returnTable.Rows[k]["return_date"] +
-                         "\",\"退货 " + returnTable.Rows[k]["product_name"] + " " + returnTable.Rows[k]["product_color"] + " " + returnTable.Rows[k]["product_size"] + "\",\"" +
+                         "\",\"退货 " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_name"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_color"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_size"].ToString()) + "\",\"" +
                          returnTable.Rows[k]["product_weight"] + "\",\"" + Dictionary.Precision(returnTable.Rows[k]["product_price"].ToString()) + "\",\"" +
                          (Convert.ToInt32(returnTable.Rows[k]["return_kp"].ToString()) == 1 ? "K" : "B") + "\",\"" + Dictionary.Precision(returnTable.Rows[k]["price"].ToString()) + "\"," +
                          "\"\",\"\",\"\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, returnTable.Rows[k]["return_date"].ToString())) + "\"]},";
@@ -139,7 +139,7 @@ namespace BRAVONIA.application
                     }
                 }
                 rows += "{\"id\":\"" + m + "\",\"cell\":[\"" + row["deliver_id"] + "\",\"0\",\"" + row["deliver_date"] +
-                  "\",\"" + row["product_name"] + " " + row["product_color"] + " " + row["product_size"] + "\",\"" + row["deliver_weight"] + "\",\"" + Dictionary.Precision(row["product_saleprice"].ToString()) + "\",\"" +
+                  "\",\"" + HttpUtility.JavaScriptStringEncode(row["product_name"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(row["product_color"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(row["product_size"].ToString()) + "\",\"" + row["deliver_weight"] + "\",\"" + Dictionary.Precision(row["product_saleprice"].ToString()) + "\",\"" +
                   (Convert.ToInt32(row["order_kp"].ToString()) == 1 ? "K" : "B") + "\",\"" + Dictionary.Precision(row["price"].ToString()) + "\",\"\",\"\",\"\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, row["deliver_date"].ToString())) + "\"]}";
                 i++;
                 m++;
@@ -158,7 +158,7 @@ namespace BRAVONIA.application
                         if (Convert.ToDateTime(payTable.Rows[i]["payment_date"]) > Convert.ToDateTime(returnTable.Rows[k]["return_date"]))
                         {
                             rows += "{\"id\":\"" + m + "\",\"cell\":[\"" + returnTable.Rows[k]["detail_id"] + "\",\"-1\",\"" + returnTable.Rows[k]["return_date"] +
-                             "\",\"退货 " + returnTable.Rows[k]["product_name"] + " " + returnTable.Rows[k]["product_color"] + " " + returnTable.Rows[k]["product_size"] + "\",\"" +
+                             "\",\"退货 " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_name"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_color"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_size"].ToString()) + "\",\"" +
                              returnTable.Rows[k]["product_weight"] + "\",\"" + Dictionary.Precision(returnTable.Rows[k]["product_price"].ToString()) + "\",\"" +
                              (Convert.ToInt32(returnTable.Rows[k]["return_kp"].ToString()) == 1 ? "K" : "B") + "\",\"" + Dictionary.Precision(returnTable.Rows[k]["price"].ToString()) + "\"," +
                              "\"\",\"\",\"\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, returnTable.Rows[k]["return_date"].ToString())) + "\"]},";
@@ -171,7 +171,7 @@ namespace BRAVONIA.application
                         }
                     }
                     rows += "{\"id\":\"" + m + "\",\"cell\":[\"" + payTable.Rows[i]["payment_id"] + "\",\"1\",\"" + payTable.Rows[i]["payment_date"] +
-                         "\",\"" + payTable.Rows[i]["remark"] + "\",\"\",\"\",\"\",\"\",\"\",\"\",\"" + Dictionary.Precision(payTable.Rows[i]["payment_money"].ToString()) + "\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, payTable.Rows[i]["payment_date"].ToString())) + "\"]}";
+                         "\",\"" + HttpUtility.JavaScriptStringEncode(payTable.Rows[i]["remark"].ToString()) + "\",\"\",\"\",\"\",\"\",\"\",\"\",\"" + Dictionary.Precision(payTable.Rows[i]["payment_money"].ToString()) + "\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, payTable.Rows[i]["payment_date"].ToString())) + "\"]}";
                     j++;
                     m++;
                     if (j < payTable.Rows.Count)
@@ -189,7 +189,7 @@ namespace BRAVONIA.application
                 for (i = k; i < returnTable.Rows.Count; i++)
                 {
                     rows += "{\"id\":\"" + m + "\",\"cell\":[\"" + returnTable.Rows[k]["detail_id"] + "\",\"-1\",\"" + returnTable.Rows[k]["return_date"] +
-                         "\",\"退货 " + returnTable.Rows[k]["product_name"] + " " + returnTable.Rows[k]["product_color"] + " " + returnTable.Rows[k]["product_size"] + "\",\"" +
+                         "\",\"退货 " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_name"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_color"].ToString()) + " " + HttpUtility.JavaScriptStringEncode(returnTable.Rows[k]["product_size"].ToString()) + "\",\"" +
                          returnTable.Rows[k]["product_weight"] + "\",\"" + Dictionary.Precision(returnTable.Rows[k]["product_price"].ToString()) + "\",\"" +
                          (Convert.ToInt32(returnTable.Rows[k]["return_kp"].ToString()) == 1 ? "K" : "B") + "\",\"" + Dictionary.Precision(returnTable.Rows[k]["price"].ToString()) + "\"," +
                          "\"\",\"\",\"\",\"" + Dictionary.Precision(getarrearagebydate(strcustname, returnTable.Rows[k]["return_date"].ToString())) + "\"]" +
@@ -222,7 +222,7 @@ namespace BRAVONIA.application
                 DataSet ds = mydb.getDataSet(strsql);
                 foreach (DataRow dr in ds.Tables[0].Rows)
                 {
-                    strcustomer += "<option value='" + dr["custom_id"] + "'>" + dr["custom_name"] + "</option>";
+                    strcustomer += "<option value='" + dr["custom_id"] + "'>" + HttpUtility.HtmlEncode(dr["custom_name"].ToString()) + "</option>";
                 }
                 strsql = "SELECT manager_id, manager_name FROM Manager WHERE manager_delete = 0";
                 ds = mydb.getDataSet(strsql);

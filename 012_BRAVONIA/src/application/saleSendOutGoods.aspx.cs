@@ -3,6 +3,7 @@ using System.Web.UI;
 using System; using DBUnitity;
 
 using System.Data;
+using System.Web;
 using System.Data.SqlClient;
 using System.Resources;
 using System.Text.RegularExpressions;
@@ -377,19 +378,19 @@ namespace BRAVONIA.application
                     strResult += ",";
                 }
                 strResult += "{\"id\":\"" + dt.Rows[i]["produce_id"] + "\",\"cell\":[\"" + dt.Rows[i]["produce_id"]
-                    + "\",\"" + dt.Rows[i]["custom_no"]
-                    + "\",\"" + dt.Rows[i]["custom_name"]
-                    + "\",\"" + dt.Rows[i]["product_name"]
-                    + "\",\"" + dt.Rows[i]["product_color"]
-                    + "\",\"" + dt.Rows[i]["product_size"]
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["custom_no"].ToString())
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["custom_name"].ToString())
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["product_name"].ToString())
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["product_color"].ToString())
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["product_size"].ToString())
                     + "\",\"" + dt.Rows[i]["product_weight"]
                     + "\",\"" + dt.Rows[i]["product_saleprice"]
                     + "\",\"" + dt.Rows[i]["product_price"]
                     + "\",\"" + (Convert.ToInt32(dt.Rows[i]["order_kp"].ToString()) == 1 ? "K" : "B")
-                    + "\",\"" + dt.Rows[i]["product_uses"]
-                    + "\",\"" + dt.Rows[i]["remark"]
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["product_uses"].ToString())
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["remark"].ToString())
                     + "\",\"" + dt.Rows[i]["submitdate"]
-                    + "\",\"" + dt.Rows[i]["workshop_name"]
+                    + "\",\"" + HttpUtility.JavaScriptStringEncode(dt.Rows[i]["workshop_name"].ToString())
                     + "\",\"" + dt.Rows[i]["produce_weight"]
                     + "\",\"" + dt.Rows[i]["produce_number"]
                     + "\",\"" + dt.Rows[i]["produce_date"]

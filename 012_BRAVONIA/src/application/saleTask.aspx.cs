@@ -6,6 +6,8 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Xml;
 using System.Data;
+using System.Data.SqlClient;
+using System.Linq;
 using System.Text.RegularExpressions;
 #endregion
 namespace BRAVONIA.application
@@ -21,14 +23,14 @@ namespace BRAVONIA.application
             switch (Request.Params["action"].ToString())
             {
                 case "main":
-                    result = gettasklist(Request.Params["uid"].ToString(), Request.Params["vis"].ToString()
+                    result = gettasklist(Convert.ToString(Session["userid"]), Convert.ToString(Session["uservis"])
                         , Request.Params["rows"].ToString(), Request.Params["page"].ToString());
                     break;
                 case "sub":
                     result = gettaskdetail(Request.Params["id"].ToString());
                     break;
                 case "order":
-                    result = getorderlist(Request.Params["uid"].ToString(), Request.Params["vis"].ToString()
+                    result = getorderlist(Convert.ToString(Session["userid"]), Convert.ToString(Session["uservis"])
                         , Request.Params["ids"].ToString(),Request.Params["wsp"].ToString());
                     break;
                 case "task":
@@ -42,7 +44,7 @@ namespace BRAVONIA.application
                 case "save":
                     result = savepoptask(Request.Params["tid"].ToString(), Request.Params["tno"].ToString(),
                         Request.Params["tdate"].ToString(), Request.Params["tasklist"].ToString()
-                        , Request.Params["userid"].ToString());
+                        , Convert.ToString(Session["userid"]));
                     break;
                 case "del":
                     result = detetetask(Request.Params["tid"].ToString());
@@ -145,7 +147,15 @@ namespace BRAVONIA.application
         {
             string strcw = Server.UrlDecode(custom);
             string sql = string.Empty;
-            sql = @"select task_id,task_no,task_date,workshopid,task_workshoper from v_tasklist a where   a.task_id in (select task_id  from taskdetail where orderdetail_id in (select orderdetail_id from orderdetail where orderlist_id in( select order_id from orderlist where  datediff(day,receive_date, ''" +
+            // A customer given narrows the orders to those of the customers whose names hold it.
+            string customcondition = string.Empty;
+            if (strcw != string.Empty)
+            {
+                DataTable customs = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, "select custom_id from custom where custom_name like @name",
+                    new SqlParameter("@name", "%" + strcw + "%")).Tables[0];
+                customcondition = "custom_id in (0" + string.Concat(customs.Rows.Cast<DataRow>().Select(r => "," + Convert.ToInt32(r[0]))) + ") and ";
+            }
+            sql = @"select task_id,task_no,task_date,workshopid,task_workshoper from v_tasklist a where   a.task_id in (select task_id  from taskdetail where orderdetail_id in (select orderdetail_id from orderdetail where orderlist_id in( select order_id from orderlist where " + customcondition + @" datediff(day,receive_date, ''" +
                                                 SqlText(SqlText(begin)) + @"'')<=0 and datediff(day,receive_date, ''" + SqlText(SqlText(end)) + @"'')>=0)))";
             string splitsql = @"exec p_page_split '" + sql + @"','" + SqlText(pageindex) + @"','" + SqlText(rows) + @"'";
             DBUnitity.DBConn db = new DBUnitity.DBConn();

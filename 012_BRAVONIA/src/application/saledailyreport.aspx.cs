@@ -64,7 +64,7 @@ namespace BRAVONIA.application
                     result = result + ",";
                 }
 
-                result = result + "{\"id\":\"" + dr["arrearage_id"] + "\",\"cell\":[\"" + dr["arrearage_id"] + "\",\"" + dr["custom_name"] + "\",\"" + Dictionary.Precision(dr["_arrearage"].ToString()) + "\",\"" + dr["weight"] + "\",\"" + Dictionary.Precision(dr["balance"].ToString()) + "\",\"" + Dictionary.Precision(dr["payment"].ToString()) + "\",\"" + Dictionary.Precision(dr["arrearage_money"].ToString()) + "\",\"\"]}";
+                result = result + "{\"id\":\"" + dr["arrearage_id"] + "\",\"cell\":[\"" + dr["arrearage_id"] + "\",\"" + HttpUtility.JavaScriptStringEncode(dr["custom_name"].ToString()) + "\",\"" + Dictionary.Precision(dr["_arrearage"].ToString()) + "\",\"" + dr["weight"] + "\",\"" + Dictionary.Precision(dr["balance"].ToString()) + "\",\"" + Dictionary.Precision(dr["payment"].ToString()) + "\",\"" + Dictionary.Precision(dr["arrearage_money"].ToString()) + "\",\"\"]}";
 
                 rows = rows + 1;
             }

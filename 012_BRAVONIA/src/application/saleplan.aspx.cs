@@ -345,7 +345,7 @@ namespace BRAVONIA.application
             }
             else
             {
-                return "{result :\"1\",returnval :\"删除公司计划失败\"}";
+                return "{result :\"0\",returnval :\"删除公司计划失败\"}";
             }
         }
         private string saveperson(string oper)
@@ -353,16 +353,18 @@ namespace BRAVONIA.application
             string pid = Request["pid"].ToString();
             string pnum = Request["pnum"].ToString();
             string pdate = Request["pdate"].ToString();
+            // The plan belongs to the manager chosen in the tree, as for the plan grid's cells.
+            string mid = Request["mid"].ToString();
             string sql = string.Empty;
             DataSet ds;
             string s;
             if (oper == "padd")
             {
-                sql = "select product_id from PersonPlan where product_id='" + SqlText(pid) + "' and datediff(Month,personplan_month,'" + SqlText(pdate) + "')='0'";
+                sql = "select product_id from PersonPlan where product_id='" + SqlText(pid) + "' and manager_id='" + SqlText(mid) + "' and datediff(Month,personplan_month,'" + SqlText(pdate) + "')='0'";
                 if (new DBUnitity.DBConn().getDataSet(sql).Tables[0].Rows.Count <= 0)
                 {
 
-                    sql = "insert into PersonPlan(product_id,manager_id,personplan_num,personplan_month,perlsonplan_date) values('" + SqlText(pid) + "',1,'" + SqlText(pnum) + "','" + SqlText(pdate) + "',getdate()) SELECT @@identity as planid";
+                    sql = "insert into PersonPlan(product_id,manager_id,personplan_num,personplan_month,perlsonplan_date) values('" + SqlText(pid) + "','" + SqlText(mid) + "','" + SqlText(pnum) + "','" + SqlText(pdate) + "',getdate()) SELECT @@identity as planid";
 
                     ds = new DBUnitity.DBConn().getDataSet(sql);
                     s = ds.Tables[0].Rows[0]["planid"].ToString();
@@ -376,11 +378,11 @@ namespace BRAVONIA.application
             }
             else if (oper == "pdetail")
             {
-                sql = "select product_id from PersonallPlan where  datediff(Month,personallplan_month,'" + SqlText(pdate) + "')='0'";
+                sql = "select product_id from PersonallPlan where manager_id='" + SqlText(mid) + "' and datediff(Month,personallplan_month,'" + SqlText(pdate) + "')='0'";
                 if (new DBUnitity.DBConn().getDataSet(sql).Tables[0].Rows.Count <= 0)
                 {
 
-                    sql = "insert into PersonallPlan(manager_id,personallplan_num,personallplan_month,personallplan_date) values(1,'" + SqlText(pnum) + "','" + SqlText(pdate) + "',getdate()) SELECT @@identity as planid";
+                    sql = "insert into PersonallPlan(manager_id,personallplan_num,personallplan_month,personallplan_date) values('" + SqlText(mid) + "','" + SqlText(pnum) + "','" + SqlText(pdate) + "',getdate()) SELECT @@identity as planid";
 
                     ds = new DBUnitity.DBConn().getDataSet(sql);
                     s = ds.Tables[0].Rows[0]["planid"].ToString();
@@ -389,7 +391,7 @@ namespace BRAVONIA.application
                 }
                 else
                 {
-                    return "{result :\"1\",returnval :\"月份总计划已经存在\"}";
+                    return "{result :\"0\",returnval :\"月份总计划已经存在\"}";
                 }
             }
             else

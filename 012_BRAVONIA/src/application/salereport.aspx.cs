@@ -18,7 +18,7 @@ namespace BRAVONIA.application
 
         protected void Page_Load(object sender, EventArgs e)
         {
-            string _action = Request.Params["action"].ToString();
+            string _action = Convert.ToString(Request.Params["action"]);
             switch (_action)
             {
                 case "manager":

@@ -118,7 +118,7 @@ namespace BRAVONIA.pages
             try
             {
                 // Same-second requests overwrite the same file name.
-                string imagename = System.DateTime.Now.ToString("yyyyMMddhhsss");
+                string imagename = Guid.NewGuid().ToString("N");
                 chart.GetChartBitmap().Save(Server.MapPath("..//application//temp//" + imagename + ".jpg"));
 
                 // This short pause after saving comes before the img tag that points to the new

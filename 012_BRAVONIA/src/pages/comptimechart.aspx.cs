@@ -97,7 +97,8 @@ namespace BRAVONIA.pages
             {
                 try
                 {
-                    if (System.IO.File.Exists(f))
+                    // Images of the last hour may still be fetched by the pages that named them.
+                    if (System.IO.File.Exists(f) && System.IO.File.GetLastWriteTime(f) < DateTime.Now.AddHours(-1))
                     {
                         System.IO.File.Delete(f); //删除指定文件
                     }
@@ -128,7 +129,7 @@ namespace BRAVONIA.pages
             chart1.SeriesCollection.Add(this.getRandomData());
             try
             {
-                string _newChartFileName = DateTime.Now.ToString("yyyyMMddhhsss");
+                string _newChartFileName = Guid.NewGuid().ToString("N");
                 string _style = string.Empty;
 
                 _style = @"style='width:480px;height:350px;'";
@@ -264,7 +265,7 @@ namespace BRAVONIA.pages
                     result.Rows.Add(drs);
                 }
             }
-            else
+            else if (sql != string.Empty)
             {
                 result = new DBUnitity.DBConn().getDataSet(sql).Tables[0];
             }

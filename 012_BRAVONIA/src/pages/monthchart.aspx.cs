@@ -118,7 +118,7 @@ namespace BRAVONIA.pages
                 // The file name has second resolution (hh is 12-hour), so two requests in the same
                 // second write the same file. The "m" suffix keeps these files apart from other
                 // charts in the same folder.
-                string imagename = System.DateTime.Now.ToString("yyyyMMddhhsss");
+                string imagename = Guid.NewGuid().ToString("N");
                 chart.GetChartBitmap().Save(Server.MapPath("..//application//temp//" + imagename + "m.jpg"));
 
                 chartdiv.InnerHtml = "<img src='../application/temp/" + imagename + "m.jpg' style='height:200px;width:240px;'>";

@@ -105,7 +105,7 @@ namespace BRAVONIA.pages
             //try catch -- for when are multiple requests at the same time out of sync - just skip this one
             try
             {
-                string strdate = DateTime.Now.ToString("yyyyMMddhhsss");
+                string strdate = Guid.NewGuid().ToString("N");
                 ChartSQLSource.GetChartBitmap().Save(Server.MapPath(@"..//application//temp//" + strdate + "t.jpg"));
                 Thread.Sleep(200);
                 this.chartdiv.InnerHtml = "<img src='../application/temp/" + strdate + "t.jpg' style='height:200px;width:240px;'>";
