@@ -23,7 +23,7 @@ Public Class Map
             Return _MetersPerPixel
         End Get
         Set(ByVal value As Long)
-            _MetersPerPixel = CLng(value)
+            _MetersPerPixel = value
         End Set
     End Property
     Public Property MapGUID() As System.Guid
