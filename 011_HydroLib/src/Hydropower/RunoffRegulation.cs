@@ -153,12 +153,12 @@ namespace HydroLib.Hydropower
 
             //创建剩余质量曲线（曲线为连续的点列）上的每一个点
             double accumulateValue = 0;
-            int num = 1;
+            int intervalID = 1;
             for (int i = startingIndexInTable; i <= endingIndexInTable; i++)
             {
                 ResidualMassPoint currentrmp = new ResidualMassPoint();
-                currentrmp.IntervalID = num;
-                num++;
+                currentrmp.IntervalID = intervalID;
+                intervalID++;
                 currentrmp.IntervalAverageDischarge = iadt.IntervalAverageDischarges[i];
 
                 // Cumulative deviation from the period mean, so the last point returns to about 0.

@@ -191,18 +191,14 @@ namespace HydroLib.Utilities
             // The working arrays have fixed sizes; the input point count and the number of sampled
             // points must stay below them or indexing throws.
             double[] Y = new double[100000];
-            int num;
-            int _num;
-            int _num1;
-            int _num2;
-            int _num3;
-            int _num4;
-            int __num;
+            int sampleCount;
+            int lastIndex;
+            int splineType;
 
-            num = 0;
-            _num = xx.GetUpperBound(0);
+            sampleCount = 0;
+            lastIndex = xx.GetUpperBound(0);
             // Fixed at 2, so only the case 2 end conditions below take effect.
-            _num1 = 2;
+            splineType = 2;
             double _alpha = 0.0;
             double beta = 0.0;
             double gama = 0.0;
@@ -230,17 +226,17 @@ namespace HydroLib.Utilities
 
             #region 绘制
             //***弦xy中第i段的弦长h[i]，i=1,…,N-1***
-            num = 0;
+            sampleCount = 0;
             // h[i] is the chord length between point i-1 and point i in the x-y plane; points
             // (0,0) and (3,4) give 5. Two identical points give 0 and later divisions produce NaN
             // or infinity.
-            for (i = 1; i <= _num; i++)
+            for (i = 1; i <= lastIndex; i++)
             {
                 h[i] = Math.Pow(xx[i] - xx[i - 1], 2) + Math.Pow(yy[i] - yy[i - 1], 2);
                 h[i] = Math.Sqrt(h[i]);
             }
             //*** 求出张成步进力驱动模线的三对角方程组的方程系数和右端项***
-            switch (_num1)
+            switch (splineType)
             {
                 case 0:
                     t2[0] = (xx[1] - xx[0]) / h[1];
@@ -251,28 +247,28 @@ namespace HydroLib.Utilities
                     t2[1] = (yy[2] - yy[1]) / h[2];
                     t2[2] = (t2[1] - t2[0]) / (h[2] + h[1]);
                     gama = t2[0] - t2[2] * h[1];
-                    t2[0] = (xx[_num] - xx[_num - 1]) / h[_num];
-                    t2[1] = (xx[_num - 1] - xx[_num - 2]) / h[_num - 1];
-                    t2[2] = (t2[0] - t2[1]) / (h[_num] + h[_num - 1]);
-                    beta = t2[0] + t2[2] * h[_num];
-                    t2[0] = (yy[_num] - yy[_num - 1]) / h[_num];
-                    t2[1] = (yy[_num - 1] - yy[_num - 2]) / h[_num - 1];
-                    t2[2] = (t2[0] - t2[1]) / (h[_num] + h[_num - 1]);
-                    _beta = t2[0] + t2[2] * h[_num];
+                    t2[0] = (xx[lastIndex] - xx[lastIndex - 1]) / h[lastIndex];
+                    t2[1] = (xx[lastIndex - 1] - xx[lastIndex - 2]) / h[lastIndex - 1];
+                    t2[2] = (t2[0] - t2[1]) / (h[lastIndex] + h[lastIndex - 1]);
+                    beta = t2[0] + t2[2] * h[lastIndex];
+                    t2[0] = (yy[lastIndex] - yy[lastIndex - 1]) / h[lastIndex];
+                    t2[1] = (yy[lastIndex - 1] - yy[lastIndex - 2]) / h[lastIndex - 1];
+                    t2[2] = (t2[0] - t2[1]) / (h[lastIndex] + h[lastIndex - 1]);
+                    _beta = t2[0] + t2[2] * h[lastIndex];
                     alpha[0] = 1.0;
                     Cq[0] = 0;
-                    alpha[_num] = 1.0;
-                    bata[_num] = 0;
+                    alpha[lastIndex] = 1.0;
+                    bata[lastIndex] = 0;
                     break;
                 case 1:
                     alpha[0] = 1.0;
                     Cq[0] = 0;
                     R[0] = _alpha;
                     S[0] = gama;
-                    alpha[_num] = 1.0;
-                    bata[_num] = 0;
-                    R[_num] = beta;
-                    S[_num] = _beta;
+                    alpha[lastIndex] = 1.0;
+                    bata[lastIndex] = 0;
+                    R[lastIndex] = beta;
+                    S[lastIndex] = _beta;
                     break;
                 // Case 2 sets each end row as 2*m0 + m1 = 3*(chord slope), for x and y separately.
                 case 2:
@@ -280,52 +276,52 @@ namespace HydroLib.Utilities
                     Cq[0] = 1;
                     R[0] = 3 * (xx[1] - xx[0]) / h[1];
                     S[0] = 3 * (yy[1] - yy[0]) / h[1];
-                    alpha[_num] = 2;
-                    bata[_num] = 1;
-                    R[_num] = 3 * (xx[_num] - xx[_num - 1]) / h[_num];
-                    S[_num] = 3 * (yy[_num] - yy[_num - 1]) / h[_num];
+                    alpha[lastIndex] = 2;
+                    bata[lastIndex] = 1;
+                    R[lastIndex] = 3 * (xx[lastIndex] - xx[lastIndex - 1]) / h[lastIndex];
+                    S[lastIndex] = 3 * (yy[lastIndex] - yy[lastIndex - 1]) / h[lastIndex];
                     break;
                 case 3:
                     alpha[0] = 2;
                     Cq[0] = 1;
                     R[0] = 3 * (xx[1] - xx[0]) / h[1] - (h[1] * (xx[2] - xx[1]) / h[2] - xx[1] + xx[0]) / (h[1] + h[2]);
                     S[0] = 3 * (yy[1] - yy[0]) / h[1] - (h[1] * (yy[2] - yy[1]) / h[2] - yy[1] + yy[0]) / (h[1] + h[2]);
-                    alpha[_num] = 2;
-                    bata[_num] = 1;
-                    R[_num] = 3 * (xx[_num] - xx[_num - 1]) / h[_num];
-                    R[_num] = R[_num] + (xx[_num] - xx[_num - 1] - h[_num] * (xx[_num - 1] - xx[_num - 2]) / h[_num - 1]) / (h[_num] + h[_num - 1]);
-                    S[_num] = 3 * (yy[_num] - yy[_num - 1]) / h[_num];
-                    S[_num] = S[_num] + (yy[_num] - yy[_num - 1] - h[_num] * (yy[_num - 1] - yy[_num - 2]) / h[_num - 1]) / (h[_num] + h[_num - 1]);
+                    alpha[lastIndex] = 2;
+                    bata[lastIndex] = 1;
+                    R[lastIndex] = 3 * (xx[lastIndex] - xx[lastIndex - 1]) / h[lastIndex];
+                    R[lastIndex] = R[lastIndex] + (xx[lastIndex] - xx[lastIndex - 1] - h[lastIndex] * (xx[lastIndex - 1] - xx[lastIndex - 2]) / h[lastIndex - 1]) / (h[lastIndex] + h[lastIndex - 1]);
+                    S[lastIndex] = 3 * (yy[lastIndex] - yy[lastIndex - 1]) / h[lastIndex];
+                    S[lastIndex] = S[lastIndex] + (yy[lastIndex] - yy[lastIndex - 1] - h[lastIndex] * (yy[lastIndex - 1] - yy[lastIndex - 2]) / h[lastIndex - 1]) / (h[lastIndex] + h[lastIndex - 1]);
 
                     break;
             }
 
             // Interior rows of the tridiagonal system: diagonal 2*(h[i]+h[i+1]), with the
             // neighbouring chord lengths off the diagonal.
-            for (_num2 = 1; _num2 <= _num - 1; _num2++)
+            for (i = 1; i <= lastIndex - 1; i++)
             {
-                alpha[_num2] = 2 * (h[_num2] + h[_num2 + 1]);
-                bata[_num2] = h[_num2 + 1];
-                Cq[_num2] = h[_num2];
-                R[_num2] = 3 * (h[_num2] * (xx[_num2 + 1] - xx[_num2]) / h[_num2 + 1] + h[_num2 + 1] * (xx[_num2] - xx[_num2 - 1]) / h[_num2]);
-                S[_num2] = 3 * (h[_num2] * (yy[_num2 + 1] - yy[_num2]) / h[_num2 + 1] + h[_num2 + 1] * (yy[_num2] - yy[_num2 - 1]) / h[_num2]);
+                alpha[i] = 2 * (h[i] + h[i + 1]);
+                bata[i] = h[i + 1];
+                Cq[i] = h[i];
+                R[i] = 3 * (h[i] * (xx[i + 1] - xx[i]) / h[i + 1] + h[i + 1] * (xx[i] - xx[i - 1]) / h[i]);
+                S[i] = 3 * (h[i] * (yy[i + 1] - yy[i]) / h[i + 1] + h[i + 1] * (yy[i] - yy[i - 1]) / h[i]);
             }
 
             #region 求Doolittle分解系数q[i]（i=1,2,…,N），0<q[i]<1,以及过渡变量M[i]
-            if (_num1 == 0)
+            if (splineType == 0)
                 Cq[0] = 0;
             else
                 Cq[0] = Cq[0] / alpha[0];
 
             // Forward elimination with in-place factor updates; a zero pivot in alpha gives
             // infinity or NaN.
-            for (_num3 = 1; _num3 <= _num; _num3++)
+            for (i = 1; i <= lastIndex; i++)
             {
-                alpha[_num3] = alpha[_num3] - bata[_num3] * Cq[_num3 - 1];
-                Cq[_num3] = Cq[_num3] / alpha[_num3];
+                alpha[i] = alpha[i] - bata[i] * Cq[i - 1];
+                Cq[i] = Cq[i] / alpha[i];
             }
 
-            if (_num1 == 0)
+            if (splineType == 0)
             {
                 M[0] = 0;
                 m[0] = 0;
@@ -335,50 +331,50 @@ namespace HydroLib.Utilities
                 M[0] = R[0] / alpha[0];
                 m[0] = S[0] / alpha[0];
             }
-            for (_num4 = 1; _num4 <= _num; _num4++)
+            for (i = 1; i <= lastIndex; i++)
             {
-                M[_num4] = (R[_num4] - bata[_num4] * M[_num4 - 1]) / alpha[_num4];
-                m[_num4] = (S[_num4] - bata[_num4] * m[_num4 - 1]) / alpha[_num4];
+                M[i] = (R[i] - bata[i] * M[i - 1]) / alpha[i];
+                m[i] = (S[i] - bata[i] * m[i - 1]) / alpha[i];
             }
             #endregion
 
             #region 求出模线在各个被测点处的二阶导数值
-            Mx[_num] = M[_num];
-            My[_num] = m[_num];
+            Mx[lastIndex] = M[lastIndex];
+            My[lastIndex] = m[lastIndex];
             // Back substitution gives the parametric end derivatives Mx and My at each node.
-            for (__num = _num - 1; __num >= 0; __num--)
+            for (i = lastIndex - 1; i >= 0; i--)
             {
-                Mx[__num] = M[__num] - Cq[__num] * Mx[__num + 1];
-                My[__num] = m[__num] - Cq[__num] * My[__num + 1];
+                Mx[i] = M[i] - Cq[i] * Mx[i + 1];
+                My[i] = m[i] - Cq[i] * My[i + 1];
             }
 
             // Cubic coefficients in the chord parameter t on segment i, chosen so the curve
             // reaches node i+1 at t = h[i+1].
-            for (int _i = 0; _i <= _num - 1; _i++)
+            for (int j = 0; j <= lastIndex - 1; j++)
             {
-                w = (3 * (xx[_i + 1] - xx[_i]) / h[_i + 1] - 2 * Mx[_i] - Mx[_i + 1]) / h[_i + 1];
-                y = (2 * (xx[_i] - xx[_i + 1]) / h[_i + 1] + Mx[_i]
-                    + Mx[_i + 1]) / h[_i + 1] / h[_i + 1];
-                z = (3 * (yy[_i + 1] - yy[_i]) / h[_i + 1] - 2 * My[_i] - My[_i + 1]) / h[_i + 1];
-                AA = (2 * (yy[_i] - yy[_i + 1]) / h[_i + 1] + My[_i]
-                    + My[_i + 1]) / h[_i + 1] / h[_i + 1];
+                w = (3 * (xx[j + 1] - xx[j]) / h[j + 1] - 2 * Mx[j] - Mx[j + 1]) / h[j + 1];
+                y = (2 * (xx[j] - xx[j + 1]) / h[j + 1] + Mx[j]
+                    + Mx[j + 1]) / h[j + 1] / h[j + 1];
+                z = (3 * (yy[j + 1] - yy[j]) / h[j + 1] - 2 * My[j] - My[j + 1]) / h[j + 1];
+                AA = (2 * (yy[j] - yy[j + 1]) / h[j + 1] + My[j]
+                    + My[j + 1]) / h[j + 1] / h[j + 1];
                 t = 0;
-                while (t < h[_i + 1])
+                while (t < h[j + 1])
                 {
-                    BB = xx[_i] + (Mx[_i] + (w + y * t) * t) * t;
-                    y_value = yy[_i] + (My[_i] + (z + AA * t) * t) * t;
-                    X[num] = BB;
-                    Y[num] = y_value;
-                    num++;
+                    BB = xx[j] + (Mx[j] + (w + y * t) * t) * t;
+                    y_value = yy[j] + (My[j] + (z + AA * t) * t) * t;
+                    X[sampleCount] = BB;
+                    Y[sampleCount] = y_value;
+                    sampleCount++;
                     // Each segment gets additionalNode samples along its own chord; a segment of
                     // length 0 gets none.
-                    t = t + h[_i + 1] / additionalNode;
+                    t = t + h[j + 1] / additionalNode;
                 }
 
                 // Appends the exact end node so every segment finishes on a data point.
-                X[num] = xx[_i + 1];
-                Y[num] = yy[_i + 1];
-                num++;
+                X[sampleCount] = xx[j + 1];
+                Y[sampleCount] = yy[j + 1];
+                sampleCount++;
             }
 
             // Pins the first sample to the first data point.
@@ -387,18 +383,18 @@ namespace HydroLib.Utilities
 
             // Linear interpolation between consecutive sampled curve points; an exact hit on the
             // final sample returns that sample's y.
-            for (int _i = 0; _i <= num - 1; _i++)
+            for (int j = 0; j <= sampleCount - 1; j++)
             {
-                if ((x == X[_i]) && (_i == (num - 1)))
+                if ((x == X[j]) && (j == (sampleCount - 1)))
                 {
-                    result = Y[_i];
+                    result = Y[j];
                     break;
                 }
 
-                if ((x >= X[_i]) && (x < X[1 + _i]))
+                if ((x >= X[j]) && (x < X[1 + j]))
                 {
-                    result = Y[_i] + (Y[_i + 1] - Y[_i]) * (x - X[_i])
-                        / (X[_i + 1] - X[_i]);
+                    result = Y[j] + (Y[j + 1] - Y[j]) * (x - X[j])
+                        / (X[j + 1] - X[j]);
                     break;
                 }
             }
