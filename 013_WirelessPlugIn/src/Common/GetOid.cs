@@ -169,11 +169,11 @@ namespace WirelessPlugIn.Common
 
            try
            {
-               switchentity.ClusterPrioirty = System.Configuration.ConfigurationSettings.AppSettings["ClusterPriority_" + DeviceType].ToString();
+               switchentity.ClusterPriority = System.Configuration.ConfigurationSettings.AppSettings["ClusterPriority_" + DeviceType].ToString();
            }
            catch
            {
-               switchentity.ClusterPrioirty = "";
+               switchentity.ClusterPriority = "";
            }
 
            try
@@ -289,11 +289,11 @@ namespace WirelessPlugIn.Common
 
            try
            {
-               switchentity.RougeAccessPoints = System.Configuration.ConfigurationSettings.AppSettings["TotalRogueAPs_" + DeviceType].ToString();
+               switchentity.RogueAccessPoints = System.Configuration.ConfigurationSettings.AppSettings["TotalRogueAPs_" + DeviceType].ToString();
            }
            catch
            {
-               switchentity.RougeAccessPoints = "";
+               switchentity.RogueAccessPoints = "";
            }
 
            try
@@ -316,20 +316,20 @@ namespace WirelessPlugIn.Common
 
            try
            {
-               switchentity.RougeAPMitigationCount = System.Configuration.ConfigurationSettings.AppSettings["RogueAPMitigationCount_" + DeviceType].ToString();
+               switchentity.RogueAPMitigationCount = System.Configuration.ConfigurationSettings.AppSettings["RogueAPMitigationCount_" + DeviceType].ToString();
            }
            catch
            {
-               switchentity.RougeAPMitigationCount = "";
+               switchentity.RogueAPMitigationCount = "";
            }
 
            try
            {
-               switchentity.RougeAPMitigationLimit = System.Configuration.ConfigurationSettings.AppSettings["RogueAPMitigationLimit_" + DeviceType].ToString();
+               switchentity.RogueAPMitigationLimit = System.Configuration.ConfigurationSettings.AppSettings["RogueAPMitigationLimit_" + DeviceType].ToString();
            }
            catch
            {
-               switchentity.RougeAPMitigationLimit = "";
+               switchentity.RogueAPMitigationLimit = "";
            }
 
                try

@@ -32,7 +32,7 @@ namespace WirelessPlugIn.Common
         /// </summary>
         private string ipAddress;
         private string connectionFailedAccessPoints;
-        private string clusterPrioirty;
+        private string clusterPriority;
         private string maximumManagedAccessPoints;
         private string distributedTunnelClients;
         private string wlanUtilization;
@@ -44,11 +44,11 @@ namespace WirelessPlugIn.Common
         private string wlanPacketsTransmitDropped;
         private string wlanBytesReceiveDropped;
         private string wlanPacketsReceiveDropped;
-        private string rougeAccessPoints;
+        private string rogueAccessPoints;
         private string standaloneAccessPoints;
         private string detectedClients;
-        private string rougeAPMitigationCount;
-        private string rougeAPMitigationLimit;
+        private string rogueAPMitigationCount;
+        private string rogueAPMitigationLimit;
         private string maximumAssociatedClients;
         private string maximumDetectedClients;
         private string maximumPreauthenticationHistoryEntries;
@@ -95,7 +95,7 @@ namespace WirelessPlugIn.Common
             // The default here is "0", not "", unlike IP above.
             this.ipAddress = "0";
             this.connectionFailedAccessPoints = "0";
-            this.clusterPrioirty = "0";
+            this.clusterPriority = "0";
             this.maximumManagedAccessPoints = "0";
             this.distributedTunnelClients = "0";
             this.wlanUtilization = "0";
@@ -107,11 +107,11 @@ namespace WirelessPlugIn.Common
             this.wlanPacketsTransmitDropped = "0";
             this.wlanBytesReceiveDropped = "0";
             this.wlanPacketsReceiveDropped = "0";
-            this.rougeAccessPoints = "0";
+            this.rogueAccessPoints = "0";
             this.standaloneAccessPoints = "0";
             this.detectedClients = "0";
-            this.rougeAPMitigationCount = "0";
-            this.rougeAPMitigationLimit = "0";
+            this.rogueAPMitigationCount = "0";
+            this.rogueAPMitigationLimit = "0";
             this.maximumAssociatedClients = "0";
             this.maximumDetectedClients = "0";
             this.maximumPreauthenticationHistoryEntries = "0";
@@ -129,15 +129,15 @@ namespace WirelessPlugIn.Common
 
         }
 
-        public string RougeAccessPoints
+        public string RogueAccessPoints
         {
             get
             {
-                return rougeAccessPoints;
+                return rogueAccessPoints;
             }
             set
             {
-                rougeAccessPoints = value;
+                rogueAccessPoints = value;
             }
         }
 
@@ -165,27 +165,27 @@ namespace WirelessPlugIn.Common
             }
         }
 
-        public string RougeAPMitigationCount
+        public string RogueAPMitigationCount
         {
             get
             {
-                return rougeAPMitigationCount;
+                return rogueAPMitigationCount;
             }
             set
             {
-                rougeAPMitigationCount = value;
+                rogueAPMitigationCount = value;
             }
         }
 
-        public string RougeAPMitigationLimit
+        public string RogueAPMitigationLimit
         {
             get
             {
-                return rougeAPMitigationLimit;
+                return rogueAPMitigationLimit;
             }
             set
             {
-                rougeAPMitigationLimit = value;
+                rogueAPMitigationLimit = value;
             }
         }
 
@@ -414,15 +414,15 @@ namespace WirelessPlugIn.Common
                 maximumManagedAccessPoints = value;
             }
         }
-        public string ClusterPrioirty
+        public string ClusterPriority
         {
             get
             {
-                return clusterPrioirty;
+                return clusterPriority;
             }
             set
             {
-                clusterPrioirty = value;
+                clusterPriority = value;
             }
         }
         public string ConnectionFailedAccessPoints

@@ -24,7 +24,7 @@ namespace WirelessPlugIn.Monitor
                     switches++;
                     SwitchEntity oid = Oids.GetSwitchEntityGlobal(device.Model);
                     string[] oids = { oid.TotalAccessPoints, oid.ManagedAccessPoints, oid.DiscoveredAccessPoints, oid.ConnectionFailedAccessPoints,
-                        oid.RougeAccessPoints, oid.StandaloneAccessPoints, oid.TotalClients, oid.AuthenticatedClients, oid.DetectedClients,
+                        oid.RogueAccessPoints, oid.StandaloneAccessPoints, oid.TotalClients, oid.AuthenticatedClients, oid.DetectedClients,
                         oid.WlanUtilization, oid.WlanBytesTransmitted, oid.WlanBytesReceived, oid.WlanPacketsTransmitted, oid.WlanPacketsReceived,
                         oid.WlanBytesTransmitDropped, oid.WlanBytesReceiveDropped };
                     Snmp.SnmpClient snmp = device.Reader();

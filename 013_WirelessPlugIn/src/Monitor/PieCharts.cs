@@ -21,7 +21,7 @@ namespace WirelessPlugIn.Monitor
                 {
                     SwitchEntity oid = Oids.GetSwitchEntityGlobal(device.Model);
                     Snmp.SnmpClient snmp = device.Reader();
-                    string[] oids = { oid.ManagedAccessPoints, oid.DiscoveredAccessPoints, oid.ConnectionFailedAccessPoints, oid.RougeAccessPoints, oid.StandaloneAccessPoints };
+                    string[] oids = { oid.ManagedAccessPoints, oid.DiscoveredAccessPoints, oid.ConnectionFailedAccessPoints, oid.RogueAccessPoints, oid.StandaloneAccessPoints };
                     for (int i = 0; i < oids.Length; i++) counts[i] += Number(snmp.Get(oids[i]));
                 }
                 for (int i = 0; i < names.Length; i++) Chart.Slices.Add(new KeyValuePair<string, double>(names[i], counts[i]));
