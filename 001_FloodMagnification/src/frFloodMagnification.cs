@@ -204,7 +204,7 @@ namespace FloodMagnification
             }
         }
 
-        private void UpdateDesingFloodInDGV(int floodIndex)
+        private void UpdateDesignFloodInDGV(int floodIndex)
         {
             try
             {
@@ -234,7 +234,7 @@ namespace FloodMagnification
             MyChartForFloodMagnification.DeleteSeries(chart, "数据点选择线");
             MyChartForFloodMagnification.AddSelectionLine(chart, "数据点选择线", designFlood, this.hScrollBarSelectDataPoint.Value);
             //DataGridView中的数据
-            UpdateDesingFloodInDGV(hScrollBarSelectDataPoint.Value);
+            UpdateDesignFloodInDGV(hScrollBarSelectDataPoint.Value);
             //重新统计
             CalculateW(chart, designFlood);
         }

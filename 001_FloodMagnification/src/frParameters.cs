@@ -276,9 +276,9 @@ namespace FloodMagnification
 
         private void btSelectFile_Click(object sender, EventArgs e)
         {
-            if (oFDTpycalFloodFile.ShowDialog() == DialogResult.OK)
+            if (oFDTypicalFloodFile.ShowDialog() == DialogResult.OK)
             {
-                tBDataFile.Text = oFDTpycalFloodFile.FileName;
+                tBDataFile.Text = oFDTypicalFloodFile.FileName;
             }
         }
 

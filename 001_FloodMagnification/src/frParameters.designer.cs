@@ -63,7 +63,7 @@ namespace FloodMagnification
         private System.Windows.Forms.TextBox tBDataFile;
         private System.Windows.Forms.Label label18;
         private System.Windows.Forms.Button btSelectFile;
-        private System.Windows.Forms.OpenFileDialog oFDTpycalFloodFile;
+        private System.Windows.Forms.OpenFileDialog oFDTypicalFloodFile;
 
         /// <summary>
         /// Clean up any resources being used.
@@ -127,7 +127,7 @@ namespace FloodMagnification
             this.tBDataFile = new System.Windows.Forms.TextBox();
             this.label18 = new System.Windows.Forms.Label();
             this.btSelectFile = new System.Windows.Forms.Button();
-            this.oFDTpycalFloodFile = new System.Windows.Forms.OpenFileDialog();
+            this.oFDTypicalFloodFile = new System.Windows.Forms.OpenFileDialog();
             this.groupBox1.SuspendLayout();
             this.groupBox2.SuspendLayout();
             this.groupBox3.SuspendLayout();
