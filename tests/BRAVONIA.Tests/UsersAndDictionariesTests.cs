@@ -49,7 +49,7 @@ public class UsersAndDictionariesTests
         Assert.Equal("5", new DBConn().Scalar("select count(*) from ContractType"));
         Assert.Equal(1, new DBConn().Insert("insert into DeliverType (f_name) values ('快递')"));
         Assert.Equal(1, new DBConn().Update("update DeliverType set f_delete=-1 where f_name='快递'"));
-        object id = SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString, CommandType.Text,
+        object id = SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString, CommandType.Text,
             "select f_id from Province where f_name=@name", new SqlParameter("@name", "江苏省"));
         Assert.Equal("2", id.ToString());
         Assert.Throws<MySqlConnector.MySqlException>(() => new DBConn().getDataSet("select * from no_such_table"));

@@ -19,30 +19,30 @@ namespace DBUnitity
         /// <summary>Every result set of the batch, one table each (Table, Table1, …).</summary>
         public DataSet getDataSet(string sql)
         {
-            return SQLHelper.Query(SQLHelper.txtConnecttionString, sql);
+            return SQLHelper.Query(SQLHelper.txtConnectionString, sql);
         }
 
         /// <summary>The first column of the first row as text, "" when there is none.</summary>
         public string Scalar(string sql)
         {
-            object value = SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString, CommandType.Text, sql);
+            object value = SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString, CommandType.Text, sql);
             return value == null ? "" : value.ToString();
         }
 
         /// <summary>The number of rows the statement changed.</summary>
         public int Insert(string sql)
         {
-            return SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, sql);
+            return SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, sql);
         }
 
         public int Update(string sql)
         {
-            return SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, sql);
+            return SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, sql);
         }
 
         public int Delete(string sql)
         {
-            return SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, sql);
+            return SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, sql);
         }
     }
 }

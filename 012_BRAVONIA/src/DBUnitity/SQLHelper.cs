@@ -12,7 +12,7 @@ namespace DBUnitity
     {
         private static readonly ConnectionStringSettings Settings = ConfigurationManager.ConnectionStrings["BRAVONIA"];
 
-        public static string txtConnecttionString = Settings.ConnectionString;
+        public static string txtConnectionString = Settings.ConnectionString;
 
         private static DbProviderFactory Factory
         {
@@ -57,7 +57,7 @@ namespace DBUnitity
             return ds;
         }
 
-        public static object ExecuteSclare(string conn, CommandType type, string sql, params SqlParameter[] parameters)
+        public static object ExecuteScalar(string conn, CommandType type, string sql, params SqlParameter[] parameters)
         {
             using (DbConnection connection = Open(conn))
             {

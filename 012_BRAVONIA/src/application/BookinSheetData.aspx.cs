@@ -153,7 +153,7 @@ namespace BRAVONIA.application
 				" OrderDetail as d inner join orderlist as l on d.orderlist_id=l.order_id inner join custom as c" + 
 				" on c.custom_id=l.custom_id  where d.orderdetail_id=" + SqlNumber(Request.Params["edetailid"].Trim());
 
-			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnecttionString,strqureysql).Tables[0];
+			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnectionString,strqureysql).Tables[0];
 
 			if (tableresult.Rows.Count == 0)
 			{				
@@ -165,7 +165,7 @@ namespace BRAVONIA.application
 				string queryhavCountOrder = "select sum(product_weight) from OrderDetail as d,Orderlist as l where d.orderlist_id=l.order_id " +
 					"and l.order_visual=0 and l.order_valid=0 and custom_id=" + 
 					tableresult.Rows[0]["custom_id"].ToString().Trim() + " and datediff(month,'"+tableresult.Rows[0]["order_date"].ToString().Trim()+"',l.order_date)=0";
-				object strCount= SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString,CommandType.Text, queryhavCountOrder);
+				object strCount= SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString,CommandType.Text, queryhavCountOrder);
 				if (strCount == null || strCount.ToString() == "")
 				{
 					strCount = "0";
@@ -205,7 +205,7 @@ namespace BRAVONIA.application
 					if (tableresult.Rows[0]["order_valid"].ToString().Trim() == "1")
 					{
 						// An order over its quota is not in hadCount, so all of its own lines are added.
-						decimal orderWeight = System.Convert.ToDecimal(SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString, CommandType.Text,
+						decimal orderWeight = System.Convert.ToDecimal(SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString, CommandType.Text,
 							"select sum(product_weight) from OrderDetail where orderlist_id=@id", new SqlParameter("@id", currentvalidid)));
 						if ((hadCount + orderWeight - orderWeightOld + newweight) <= customMaxOrderNum)
 						{
@@ -218,7 +218,7 @@ namespace BRAVONIA.application
 				{
 					strUpdate = strUpdate + ";update orderlist set order_valid=1,order_proval=0 where order_id=" + currentvalidid;
 				}
-				if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strUpdate) > 0)
+				if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strUpdate) > 0)
 				{
 					this.Response.Write(info);	
 				}
@@ -237,7 +237,7 @@ namespace BRAVONIA.application
 				" orderlist as l inner join custom as c on c.custom_id=l.custom_id "+
 				" where l.order_id=" + SqlNumber(Request.Params["eorderid"].Trim());
 
-			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnecttionString,strqureysql).Tables[0];
+			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnectionString,strqureysql).Tables[0];
 
 			if (tableresult.Rows.Count == 0)
 			{				
@@ -249,7 +249,7 @@ namespace BRAVONIA.application
 				string queryhavCountOrder = "select sum(product_weight) from OrderDetail as d,Orderlist as l where d.orderlist_id=l.order_id " +
 					"and l.order_visual=0 and l.order_valid=0 and custom_id=" + 
 					tableresult.Rows[0]["custom_id"].ToString().Trim() + " and datediff(month,'"+tableresult.Rows[0]["order_date"].ToString().Trim()+"',l.order_date)=0";
-				object strCount= SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString,CommandType.Text, queryhavCountOrder);
+				object strCount= SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString,CommandType.Text, queryhavCountOrder);
 				if (strCount == null || strCount.ToString() == "")
 				{
 					strCount = "0";
@@ -284,7 +284,7 @@ namespace BRAVONIA.application
 				}
 				strUpdateOrderList = strUpdateOrderList + " where order_id=" + tableresult.Rows[0]["order_id"].ToString().Trim(); 
 
-				if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strinsertOderDetail + ";" + strUpdateOrderList) > 0)
+				if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strinsertOderDetail + ";" + strUpdateOrderList) > 0)
 				{
 					this.Response.Write(info);	
 				}
@@ -300,7 +300,7 @@ namespace BRAVONIA.application
 				"',submit_date='" + Request.Params["esubmitdate"].Trim().Replace("'","''") + "',order_kp=" +
 				SqlNumber(Request.Params["ekp"].Trim()) + " where order_id=" + SqlNumber(Request.Params["eorderid"].Trim()); 
 			
-			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strsql) > 0)
+			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strsql) > 0)
 			{
 				this.Response.Write("true");	
 			}
@@ -316,7 +316,7 @@ namespace BRAVONIA.application
 			string sheetdetail_id = Request.QueryString["sheetdetail_id"].ToString();
 		
 			string updatestr = "delete from orderDetail where orderdetail_id=" + SqlNumber(sheetdetail_id) + ";";
-			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, updatestr) > 0)
+			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, updatestr) > 0)
 			{
 				this.Response.Write("true");
 			}
@@ -334,7 +334,7 @@ namespace BRAVONIA.application
 				this.Response.Write("{flag:'false'}");
 				return;
 			}
-			string strCotract = "select a.contract_no,a.tip_date, a.contract_validate,c.contracttype_id,c.contracttype_name,a.contract_text, b.custom_name,b.max_ordernum from contract as a , custom as b, contracttype as c " +
+			string strContract = "select a.contract_no,a.tip_date, a.contract_validate,c.contracttype_id,c.contracttype_name,a.contract_text, b.custom_name,b.max_ordernum from contract as a , custom as b, contracttype as c " +
 				" where a.custom_id=b.custom_id and c.contracttype_id=a.contracttype_id and a.isactive=1 and datediff(day,a.contract_validate,getdate())<=0 and a.custom_id=" + 
 				coustomerid;
 			string queryhavCount = "select sum(product_weight) from OrderDetail as d,Orderlist as l where d.orderlist_id=l.order_id " +
@@ -342,8 +342,8 @@ namespace BRAVONIA.application
 				coustomerid + " and datediff(month,getdate(),l.receive_date)=0";
 			try
 			{
-				DataTable table = SQLHelper.Query(SQLHelper.txtConnecttionString,strCotract).Tables[0];
-				object strCount= SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString,CommandType.Text, queryhavCount);
+				DataTable table = SQLHelper.Query(SQLHelper.txtConnectionString,strContract).Tables[0];
+				object strCount= SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString,CommandType.Text, queryhavCount);
 				if (strCount == null || strCount.ToString() == "")
 				{
 					strCount = "0";
@@ -400,7 +400,7 @@ namespace BRAVONIA.application
 			DataTable table;
 			try
 			{
-				table = SQLHelper.Query(SQLHelper.txtConnecttionString,	strCustomer).Tables[0];
+				table = SQLHelper.Query(SQLHelper.txtConnectionString,	strCustomer).Tables[0];
 			}
 			catch(Exception)
 			{
@@ -413,10 +413,10 @@ namespace BRAVONIA.application
 				delicustomerid = table.Rows[0]["manager_id"].ToString();
 
 				//2: 验证这个货号的客户合同是否过期
-				string strCotract = "select * from contract where isactive=1 and datediff(day,contract_validate,getdate())<=0 and "+
+				string strContract = "select * from contract where isactive=1 and datediff(day,contract_validate,getdate())<=0 and "+
 					" custom_id=" + customerid;
 
-				DataTable table1 = SQLHelper.Query(SQLHelper.txtConnecttionString,	strCotract).Tables[0];
+				DataTable table1 = SQLHelper.Query(SQLHelper.txtConnectionString,	strContract).Tables[0];
 				
 			
 				if (table1.Rows.Count > 0)
@@ -424,7 +424,7 @@ namespace BRAVONIA.application
 					//3: 查询是否超额
 					string	queryhavCount = "select sum(product_weight) from OrderDetail as d,Orderlist as l where d.orderlist_id=l.order_id" + 
 						" and l.order_visual=0 and l.order_valid=0 and custom_id=" + customerid + " and datediff(month,getdate(),l.receive_date)=0";
-					object strCount= SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString,CommandType.Text, queryhavCount);
+					object strCount= SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString,CommandType.Text, queryhavCount);
 					if (strCount == null || strCount.ToString() == "")
 					{
 						strCount = 0;
@@ -459,7 +459,7 @@ namespace BRAVONIA.application
 						SqlNumber(cotainerinfo[3]) +
 						",0," + SqlNumber(userid) + ",'" + System.DateTime.Now.ToString() + "','" + cotainerinfo[0].Replace("'","''") + "','" + cotainerinfo[2].Replace("'","''") + "');SELECT SCOPE_IDENTITY();" ;
 
-					object orderlistid = SQLHelper.ExecuteSclare(SQLHelper.txtConnecttionString, CommandType.Text, insertbody);
+					object orderlistid = SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString, CommandType.Text, insertbody);
 					if (orderlistid == null || orderlistid.ToString() == "")
 					{
 						this.Response.Write("false");
@@ -498,14 +498,14 @@ namespace BRAVONIA.application
 								}
 								if (strinertdetail.Length > 0)
 								{
-									iaffects = SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strinertdetail);
+									iaffects = SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strinertdetail);
 								}
 							}
 							finally
 							{
 								if (iaffects == 0)
 								{
-									SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, "delete from orderlist where order_id=@id", new SqlParameter("@id", orderlistid));
+									SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, "delete from orderlist where order_id=@id", new SqlParameter("@id", orderlistid));
 								}
 							}
 							if (strinertdetail.Length > 0)
@@ -559,7 +559,7 @@ namespace BRAVONIA.application
 			string flag = Request.Params["flag"].ToString();
 			string strsql = "update orderlist set order_valid=" + SqlNumber(flag) + ",order_proval=1 where order_id=" + SqlNumber(Request.Params["orderid"].ToString());
 			
-			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strsql) > 0)
+			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strsql) > 0)
 			{
 				this.Response.Write("true");
 			}
@@ -574,7 +574,7 @@ namespace BRAVONIA.application
 			#region 代码折叠
 			string updatestr = "update orderlist set order_visual=1 where order_id=" + SqlNumber(orderid);
 
-			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, updatestr) > 0)
+			if (SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, updatestr) > 0)
 			{
 				this.Response.Write("true");
 			}
@@ -627,7 +627,7 @@ namespace BRAVONIA.application
 					"product_price,product_saleprice,d.product_workshop,f_name,"+
 					"product_uses,remark from orderDetail d ,product p,workshop w where p.product_id=d.product_id and d.product_workshop=w.f_id  and " + conditions;
 
-				DataTable table = SQLHelper.Query(SQLHelper.txtConnecttionString, sql).Tables[0];
+				DataTable table = SQLHelper.Query(SQLHelper.txtConnectionString, sql).Tables[0];
 				if (table.Rows.Count == 0)
 				{
 					this.Response.Write(errReturn);
@@ -686,7 +686,7 @@ namespace BRAVONIA.application
 				string orderBy = "exec p_page_split '" + allsql + "','" + page.Replace("'", "''") + "','" + rows.Replace("'", "''") +"'";
 
 
-				DataSet dsp1 = SQLHelper.Query(SQLHelper.txtConnecttionString, orderBy);
+				DataSet dsp1 = SQLHelper.Query(SQLHelper.txtConnectionString, orderBy);
 				DataTable table = dsp1.Tables[1];
 				if (table.Rows.Count == 0)
 				{

@@ -122,7 +122,7 @@ namespace BRAVONIA.application
             //判断合同编号是否重复
             string judgequery = "select count(*) from contract where contract_no='" + editcontract
                 + "' and contract_id !='" + quote(Request.Params["contractid"].Trim()) + "'";
-            object judghavecn = DBUnitity.SQLHelper.ExecuteSclare(DBUnitity.SQLHelper.txtConnecttionString,
+            object judghavecn = DBUnitity.SQLHelper.ExecuteScalar(DBUnitity.SQLHelper.txtConnectionString,
                                                                   CommandType.Text, judgequery);
             if (System.Convert.ToInt32(judghavecn) > 0)
             {
@@ -152,7 +152,7 @@ namespace BRAVONIA.application
                                                quote(Request.Params["broud"].Trim()) + "','" +
                                                quote(Request.Params["broudin"].Trim()) + "','" +
                                                quote(Request.Params["broudout"].Trim()) + "');SELECT @@IDENTITY";
-                    object obrestriction = DBUnitity.SQLHelper.ExecuteSclare(DBUnitity.SQLHelper.txtConnecttionString,
+                    object obrestriction = DBUnitity.SQLHelper.ExecuteScalar(DBUnitity.SQLHelper.txtConnectionString,
                                                                              CommandType.Text, restrictioninsert);
                     if (!obrestriction.Equals(null) && obrestriction.ToString().Trim() != "")
                     {
@@ -177,7 +177,7 @@ namespace BRAVONIA.application
             sqlquery = sqlquery + ",maxmoney='" + maxmoney + "',restriction_id=" + restrictionid
                 + "  where contract_id='" + quote(Request.Params["contractid"].Trim()) + "'";
 
-            if (DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text,
+            if (DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnectionString, CommandType.Text,
                                                     sqlquery) > 0)
             {
                 Response.Write("true");
@@ -196,7 +196,7 @@ namespace BRAVONIA.application
         private void delcontractbyid()
         {
             string sql = "delete from contract where contract_id='" + quote(Request.QueryString["contract_id"].ToString()) + "'";
-            if (DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text,
+            if (DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnectionString, CommandType.Text,
                                                     sql) > 0)
             {
                 Response.Write("true");
@@ -241,7 +241,7 @@ namespace BRAVONIA.application
 
             //判断合同编号是否重复
             string judgequery = "select count(*) from contract where contract_no='" + contractno + "'";
-            object judghavecn = DBUnitity.SQLHelper.ExecuteSclare(DBUnitity.SQLHelper.txtConnecttionString,
+            object judghavecn = DBUnitity.SQLHelper.ExecuteScalar(DBUnitity.SQLHelper.txtConnectionString,
                                                                   CommandType.Text, judgequery);
             if (System.Convert.ToInt32(judghavecn) > 0)
             {
@@ -254,7 +254,7 @@ namespace BRAVONIA.application
             DataTable customidtab;
             try
             {
-                customidtab = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString,
+                customidtab = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString,
                                                                       sqlcustomid).Tables[0];
                 if (customidtab.Rows.Count <= 0)
                 {
@@ -294,7 +294,7 @@ namespace BRAVONIA.application
                     string broudout = quote(Request.Params["broudout"].Trim());
                     string restrictioninsert = "insert into Restriction(bounds,ltpolicy,gtpolicy) values ('"
                         + broud + "','" + broudin + "','" + broudout + "');SELECT @@IDENTITY";
-                    restrictionid = DBUnitity.SQLHelper.ExecuteSclare(DBUnitity.SQLHelper.txtConnecttionString,
+                    restrictionid = DBUnitity.SQLHelper.ExecuteScalar(DBUnitity.SQLHelper.txtConnectionString,
                                                                               CommandType.Text, restrictioninsert);
                     break;
                 case "3":
@@ -345,7 +345,7 @@ namespace BRAVONIA.application
                        + "','" + quote(Request.Params["state"].Trim()) + "')";
             try
             {
-                if (DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnecttionString,
+                if (DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnectionString,
                                    CommandType.Text, sqlstr) > 0)
                 {
                     Response.Write("true");
@@ -405,7 +405,7 @@ namespace BRAVONIA.application
 
             string sqlstr = "exec p_page_split '" + sql + "','" + quote(pageindex) + "','" + quote(pagecount) + "'";
             
-            DataSet ds = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sqlstr);
+            DataSet ds = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sqlstr);
             DataTable rows = ds.Tables[1];
             if (rows.Rows.Count == 0)
             {

@@ -83,7 +83,7 @@ namespace BRAVONIA.application
             double sumpaymoney2 = 0.00;
 
             //查询数据库
-            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (dt.Rows.Count == 0)
             {
                 Response.Write("{flag:'false'}");

@@ -84,7 +84,7 @@ namespace BRAVONIA.application
             string page = Request.Params["page"].ToString();
             string rows = Request.Params["rows"].ToString();
             string sqlstr = "exec p_page_split '" + sql + "','" + page.Replace("'", "''") + "','" + rows.Replace("'", "''") + "'";
-            DataSet ds = SQLHelper.Query(SQLHelper.txtConnecttionString, sqlstr);
+            DataSet ds = SQLHelper.Query(SQLHelper.txtConnectionString, sqlstr);
             DataTable dt = ds.Tables[1];
             if (dt.Rows.Count == 0)
             {

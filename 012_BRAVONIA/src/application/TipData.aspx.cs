@@ -91,7 +91,7 @@ namespace BRAVONIA.application
         //统计合同记录数目
         private int countcontractisactive() {
              string sqlstr = "select count(*) from contract where isactive=1 and datediff(day,contract_validate,getdate())>0";
-                object count =  DBUnitity.SQLHelper.ExecuteSclare(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text, sqlstr, (SqlParameter[])null);
+                object count =  DBUnitity.SQLHelper.ExecuteScalar(DBUnitity.SQLHelper.txtConnectionString, CommandType.Text, sqlstr, (SqlParameter[])null);
                 if (count.Equals(null) || count.ToString() == "")
                 {
                     return 0;
@@ -109,7 +109,7 @@ namespace BRAVONIA.application
         {
             int total = 0;
             string sql = "select contracttype_id,maxmoney,arrearage_money from dbo.v_tipdatedata where datediff(day,getdate(),cast(tipdate as datetime))<3 and arrearage_money>0";
-            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (dt.Rows.Count == 0)
             {
                 return 0;
@@ -142,7 +142,7 @@ namespace BRAVONIA.application
             
             try
             {
-                DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+                DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
 
                 if (dt.Rows.Count > 0)
                 {
@@ -191,7 +191,7 @@ namespace BRAVONIA.application
             string page = Request.Params["page"].ToString();
             string rows = Request.Params["rows"].ToString();
             string sql = "exec p_page_split '" + subsql + "','" + page.Replace("'", "''") + "','" + rows.Replace("'", "''") + "'";
-            DataSet ds = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql);
+            DataSet ds = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql);
             DataTable dt = ds.Tables[1];
             string resultxml;
             if (dt.Rows.Count == 0)

@@ -53,7 +53,7 @@ namespace BRAVONIA.application
                     + "backup database " + dataname + " to  disk='" + path + time.ToString("yyyyMMddHHmmss") + ".bak' with   init;";
                 try
                 {
-                    if (DBUnitity.SQLHelper.ExecuteNonQueryNoTrans(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text, sql, null) > 0)
+                    if (DBUnitity.SQLHelper.ExecuteNonQueryNoTrans(DBUnitity.SQLHelper.txtConnectionString, CommandType.Text, sql, null) > 0)
                     {
                         Response.Write("true");
                     }
@@ -87,8 +87,8 @@ namespace BRAVONIA.application
                 {
                     //先查询数据库占用信息，关闭进程
                     string sql = "select spid from master..sysprocesses where dbid=db_id( '" + dataname + "') ";
-                    DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
-                    DbConnection sqlconn = DBUnitity.SQLHelper.Open(DBUnitity.SQLHelper.txtConnecttionString);
+                    DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
+                    DbConnection sqlconn = DBUnitity.SQLHelper.Open(DBUnitity.SQLHelper.txtConnectionString);
                     DbCommand sqlcomm = sqlconn.CreateCommand();
                     sqlcomm.CommandType = CommandType.Text;
                     sqlcomm.Connection = sqlconn;
@@ -105,7 +105,7 @@ namespace BRAVONIA.application
                     string str_sql = "Use   Master; restore   database   " + dataname + " from   DISK =  '" + path + bkname + ".bak'   with   recovery;"
                     + "use " + dataname + "; insert into BackupInfo (backupdate,backuptype,user_id,remark) values ('" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
                     + "','还原','" + user.Replace("'", "''") + "','" + Request.Params["remark"].ToString().Replace("'", "''") + "');";
-                    if (DBUnitity.SQLHelper.ExecuteNonQueryNoTrans(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text, str_sql, null) > 0)
+                    if (DBUnitity.SQLHelper.ExecuteNonQueryNoTrans(DBUnitity.SQLHelper.txtConnectionString, CommandType.Text, str_sql, null) > 0)
                     {
                         Response.Write("true");
                     }
@@ -155,7 +155,7 @@ namespace BRAVONIA.application
             string page_num = Request.Params["rows"].ToString();//每页多少行
 
             string sqlstr = "exec p_page_split '" + sql + "','" + page_index.Replace("'", "''") + "','" + page_num.Replace("'", "''") + "'";
-            DataSet resultDataSet = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sqlstr);
+            DataSet resultDataSet = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sqlstr);
             DataTable dt_str = resultDataSet.Tables[1];
             if (dt_str.Rows.Count == 0)
             {

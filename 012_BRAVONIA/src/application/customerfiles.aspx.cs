@@ -180,15 +180,15 @@ private void getdictionary()
         {
             try
             {
-                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                string conn = DBUnitity.SQLHelper.txtConnectionString;
                 // The same duplicate checks as saveCustomer, among the other customers.
-                if (Convert.ToInt32(DBUnitity.SQLHelper.ExecuteSclare(conn, CommandType.Text, "select count(*) from Custom where custom_no = @no and custom_id <> @custid",
+                if (Convert.ToInt32(DBUnitity.SQLHelper.ExecuteScalar(conn, CommandType.Text, "select count(*) from Custom where custom_no = @no and custom_id <> @custid",
                     new SqlParameter("@no", strcustno), new SqlParameter("@custid", strcustid))) > 0)
                 {
                     Response.Write("{result :\"-1\",returnval :\"客户编号不能重复\"}");
                     return;
                 }
-                if (Convert.ToInt32(DBUnitity.SQLHelper.ExecuteSclare(conn, CommandType.Text, "select count(*) from Custom where custom_name = @name and custom_id <> @custid",
+                if (Convert.ToInt32(DBUnitity.SQLHelper.ExecuteScalar(conn, CommandType.Text, "select count(*) from Custom where custom_name = @name and custom_id <> @custid",
                     new SqlParameter("@name", strcustname), new SqlParameter("@custid", strcustid))) > 0)
                 {
                     Response.Write("{result :\"-1\",returnval :\"客户姓名不能重复\"}");
@@ -217,7 +217,7 @@ private void getdictionary()
         {
             try
             {
-                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                string conn = DBUnitity.SQLHelper.txtConnectionString;
                 int moved = DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text, "update Custom set manager_id = @new where custom_id = @custid and manager_id = @old",
                     new SqlParameter("@new", strnewmanagerid), new SqlParameter("@custid", strcustid), new SqlParameter("@old", stroldmanagerid));
                 if (moved == 0)

@@ -16,7 +16,7 @@ namespace BRAVONIA.application
         {
             string outStr = "";
             
-            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sqlstr).Tables[0];
+            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sqlstr).Tables[0];
             if (dt.Rows.Count == 0)
             {
                 outStr = "{flag:'false'}";
@@ -64,7 +64,7 @@ namespace BRAVONIA.application
         public static string GetCustom()
         {
             string sqlstr = "select Custom_id,Custom_name from Custom where custom_delete=0";
-            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sqlstr).Tables[0];
+            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sqlstr).Tables[0];
             return GetJsonFromDataTable(dt);
         }
 
@@ -105,7 +105,7 @@ namespace BRAVONIA.application
             string sqlstr = "select * from Restriction where restriction_id='" + (restriction_id ?? "").Replace("'", "''") + "'";
             string outStr = "";
 
-            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sqlstr).Tables[0];
+            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sqlstr).Tables[0];
             if (dt.Rows.Count == 0)
             {
                 outStr = "{flag:'false'}";

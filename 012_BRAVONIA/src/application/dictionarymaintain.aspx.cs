@@ -1109,7 +1109,7 @@ namespace BRAVONIA.application
             Response.ContentType = "text/XML";
             filterSql = @"<?xml version=""1.0"" encoding=""UTF-8""?> ";
             int i = 0;
-            DataTable dt = SQLHelper.Query(SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable dt = SQLHelper.Query(SQLHelper.txtConnectionString, sql).Tables[0];
             if (dt.Rows.Count != 0)
             {
                 filterSql = @"" + filterSql + "<rows><page>1</page><total>" + dt.Rows.Count + "</total><records>" + dt.Rows.Count + "</records>";
@@ -1363,7 +1363,7 @@ namespace BRAVONIA.application
         public static string GetDic(string sqlstr)
         {
             string result = "";
-            DataTable dt = SQLHelper.Query(SQLHelper.txtConnecttionString, sqlstr).Tables[0];
+            DataTable dt = SQLHelper.Query(SQLHelper.txtConnectionString, sqlstr).Tables[0];
             result = "{ ";
             for (int i = 0; dt.Rows.Count > 0 && i < dt.Columns.Count; i++)
             {

@@ -100,7 +100,7 @@ namespace BRAVONIA.application
         {
             string param = "{flag:\"true\",returnval:[";
             int i = 0;
-            System.Data.DataTable dt = DBUnitity.SQLHelper.Query(SQLHelper.txtConnecttionString, sql).Tables[0];
+            System.Data.DataTable dt = DBUnitity.SQLHelper.Query(SQLHelper.txtConnectionString, sql).Tables[0];
             if (dt.Rows.Count == 0)
             {
                 Response.Write("{flag:'false'}");

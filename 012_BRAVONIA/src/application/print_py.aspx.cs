@@ -55,7 +55,7 @@ namespace BRAVONIA.application
             sql += enddate.Length > 0 ? " and receive_date <='" + SqlText(enddate) + "'" : "";
 
 
-            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable dt = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
 
 
             if (dt.Rows.Count == 0)

@@ -88,7 +88,7 @@ namespace BRAVONIA.application
             {
                 sql = sql + "and custom_city in (" + SqlNumberList(cid) + ")";
             }
-            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (table.Rows.Count == 0)
             {
                 this.result = "{result:\"0\",type:\"custom\",title:\"客户档案\",cols:\"" + table.Columns.Count.ToString() + "\",returnval:'没有数据'}";
@@ -118,9 +118,9 @@ namespace BRAVONIA.application
         {
             string sql = string.Empty;
             sql = "select custom_no,product_name,product_color,product_size,task_number,product_saleprice,product_price,CASE WHEN order_kp=0 THEN 'B' ELSE 'K' END AS order_kp,product_uses,remark,task_postprice, Replace(CONVERT(varchar, submitdate, 111),'/','-') as submitdate from v_task  where task_id=" + SqlNumber(tid);
-            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             string listSql = "select task_no,(select isnull(min(f_name),'-') from workshop where f_id=(select isnull(min(product_workshop),0) from orderdetail where orderdetail_id=(select isnull(min(orderdetail_id),0) from taskdetail where task_id =" + SqlNumber(tid) + "))) as task_workshoper from tasklist where task_id=" + SqlNumber(tid);
-            DataTable listTable = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, listSql).Tables[0];
+            DataTable listTable = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, listSql).Tables[0];
             if (table.Rows.Count == 0)
             {
                 this.result = "{result:\"0\",type:\"saletask\",title:\"任务单\",cols:\"" + table.Columns.Count.ToString() + "\",returnval:'没有数据'}";
@@ -157,7 +157,7 @@ namespace BRAVONIA.application
         private string getsaledailyreport(string date)
         {
             string sql = "select c.custom_name,weight,balance,isnull((select top 1 arrearage_money from HistoryArrearage b where recorddate < '" + SqlText(date) + "' and b.custom_id = a.custom_id and b.manager_id = a.manager_id order by recorddate desc),0) as _arrearage, (select isnull(sum (payment_money),' ')  from PayMent where payment_date='" + SqlText(date) + "' and custom_id=a.custom_id and manager_id =a.manager_id) as payment,arrearage_money from HistoryArrearage a, Custom c where datediff(day,recorddate,'" + SqlText(date) + "')=0 and c.custom_id = a.custom_id";
-            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (table.Rows.Count == 0)
             {
                 this.result = "{result:\"0\",type:\"saledailyreport\",title:\"销售日报（" + date + "）\",cols:\"" + table.Columns.Count.ToString() + "\",returnval:'没有数据'}";
@@ -186,7 +186,7 @@ namespace BRAVONIA.application
         private string getsalereport(string date)
         {
             string sql = "exec p_salereport '" + SqlText(date) + "'";
-            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (table.Rows.Count == 0)
             {
                 this.result = "{result:\"0\",type:\"salereport\",title:\"销售汇总表（" + date + "）\",cols:\"" + (table.Columns.Count - 1).ToString() + "\",returnval:'没有数据'}";
@@ -312,7 +312,7 @@ namespace BRAVONIA.application
         private string getsendout(string sid)
         {
             string sql = "select Replace(CONVERT(varchar, (select max(produce_date) from produce where orderdetail_id=a.orderdetail_id and produce_workshop=a.deliver_workshop and produce_weight>0), 111),'/','-') as produce_date,c.custom_name,f.product_name,e.product_color,e.product_size,CASE WHEN h.order_kp=0 THEN 'B' ELSE 'K' END AS order_kp,d.f_name as workshop ,(select isnull(sum(produce_number),0.00) from produce where orderdetail_id=a.orderdetail_id and produce_workshop=a.deliver_workshop and produce_weight>0) as produce_number ,(select isnull(sum(produce_weight),0.00) from produce where orderdetail_id=a.orderdetail_id and produce_workshop=a.deliver_workshop and produce_weight>0) as produce_weight,e.product_saleprice,((select isnull(sum(produce_weight),0.00) from produce where orderdetail_id=a.orderdetail_id and produce_workshop=a.deliver_workshop and produce_weight>0)* e.product_saleprice) as produce_balance,'0' as deliver_weight from  deliverdetail a  left outer join deliverlist b on b.deliver_id =a.deliver_id  left outer join custom c on c.custom_id=b.custom_id  left outer join pworkshop d on d.f_id=a.deliver_workshop   left outer join orderdetail e on e.orderdetail_id=a.orderdetail_id   left outer join product f on e.product_id=f.product_id  left outer join orderlist h on e.orderlist_id=h.order_id  left outer join deliverlist g on g.deliver_id=a.deliver_id where a.deliver_id=" + SqlNumber(sid);
-            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (table.Rows.Count == 0)
             {
                 this.result = "{result:\"0\",type:\"salesendout\",title:\"发货单\",cols:\"" + table.Columns.Count.ToString() + "\",returnval:'没有数据'}";
@@ -434,7 +434,7 @@ namespace BRAVONIA.application
             string[] totalParts = new string[] { "select '0' as deliverdetail_id,'合计' as receive_date,' ' as task_date,' ' as custom_no,' ' as custom_name,' ' as product_name, ' ' as product_color,' ' as product_size,' ' as product_weight,' ' as product_saleprice,' ' as product_price, ' ' as order_kb, ' ' as product_uses, ' ' as workshop, ' ' as produce_num, ' ' as produce_weight, ' ' as produce_date,sum(deliver_balance) as deliver_balance,sum(deliver_weight) as deliver_weight,' ' as deliver_date, ' ' as deliver_type from v_dailydeliver a", where, " " };
             string totalSql = string.Concat(totalParts);
             string sql = detailSql + " union all " + totalSql;
-            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable table = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sql).Tables[0];
             if (table.Rows.Count == 0)
             {
                 this.result = "{result:\"0\",type:\"dailydeliver\",title:\"发货日报（" + begin + "——" + end + "）\",cols:\"" + (table.Columns.Count - 1).ToString() + "\",returnval:'没有数据'}";

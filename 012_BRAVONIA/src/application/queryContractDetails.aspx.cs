@@ -113,7 +113,7 @@ namespace BRAVONIA.application
             string pagecount = Request.Params["rows"].ToString();
 
             string sqlstr = "exec p_page_split '" + sql + "','" + pageindex.Replace("'", "''") + "','" + pagecount.Replace("'", "''") + "'";
-            DataSet ds = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, sqlstr);
+            DataSet ds = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, sqlstr);
             DataTable rows = ds.Tables[1];
             if (rows.Rows.Count == 0)
             {

@@ -83,7 +83,7 @@ namespace BRAVONIA.application
             // with doubled quote marks. The page values are plain arguments and need only one
             // level of doubling.
             string cmdText = "exec p_page_split '" + sql + "','" + pageIndex.Replace("'", "''") + "','" + pageSize.Replace("'", "''") + "'";
-            System.Data.DataSet dataset = SQLHelper.Query(SQLHelper.txtConnecttionString, cmdText);
+            System.Data.DataSet dataset = SQLHelper.Query(SQLHelper.txtConnectionString, cmdText);
             // The procedure's second result set holds the page rows, and the third holds the total
             // match count in its first cell.
             System.Data.DataTable dt = dataset.Tables[1];

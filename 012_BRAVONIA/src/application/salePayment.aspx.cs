@@ -267,7 +267,7 @@ namespace BRAVONIA.application
                     new SqlParameter("@remark", remark)
                 };
 
-                SQLHelper.ExecuteNonQuery(SQLHelper.txtConnecttionString, CommandType.Text, strsql, parms);
+                SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strsql, parms);
 
                 Response.Write("{result :\"1\",returnval :\"保存成功\"}");
             }

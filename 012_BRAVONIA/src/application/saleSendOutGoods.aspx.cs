@@ -518,8 +518,8 @@ namespace BRAVONIA.application
         {
             try
             {
-                string conn = DBUnitity.SQLHelper.txtConnecttionString;
-                object id = DBUnitity.SQLHelper.ExecuteSclare(conn, CommandType.Text,
+                string conn = DBUnitity.SQLHelper.txtConnectionString;
+                object id = DBUnitity.SQLHelper.ExecuteScalar(conn, CommandType.Text,
                     "insert into DeliverList (deliver_no, custom_id, deliver_date, delivertype_id, manager_id, deliver_proval) "
                     + "select @no, custom_id, @date, @type, manager_id, 0 from Custom where custom_id = @custid; select @@IDENTITY",
                     new SqlParameter("@no", deliverno), new SqlParameter("@date", Convert.ToDateTime(deliverdate)),
@@ -538,7 +538,7 @@ namespace BRAVONIA.application
             foreach (string line in lines.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
             {
                 string[] f = line.Split('/');
-                DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnecttionString, CommandType.Text,
+                DBUnitity.SQLHelper.ExecuteNonQuery(DBUnitity.SQLHelper.txtConnectionString, CommandType.Text,
                     "insert into DeliverDetail (deliver_id, orderdetail_id, deliver_weight, deliver_num, deliver_workshop) values (@id, @detail, @weight, @num, @workshop)",
                     new SqlParameter("@id", deliverid), new SqlParameter("@detail", f[0]), new SqlParameter("@weight", f[1]),
                     new SqlParameter("@num", f[2]), new SqlParameter("@workshop", f[3]));
@@ -556,7 +556,7 @@ namespace BRAVONIA.application
         {
             try
             {
-                string conn = DBUnitity.SQLHelper.txtConnecttionString;
+                string conn = DBUnitity.SQLHelper.txtConnectionString;
                 DBUnitity.SQLHelper.ExecuteNonQuery(conn, CommandType.Text,
                     "update DeliverList set deliver_no = @no, custom_id = @custid, deliver_date = @date, delivertype_id = @type where deliver_id = @id",
                     new SqlParameter("@no", deliverno), new SqlParameter("@custid", customerid), new SqlParameter("@date", Convert.ToDateTime(deliverdate)),

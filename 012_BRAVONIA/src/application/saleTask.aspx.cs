@@ -151,7 +151,7 @@ namespace BRAVONIA.application
             string customcondition = string.Empty;
             if (strcw != string.Empty)
             {
-                DataTable customs = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnecttionString, "select custom_id from custom where custom_name like @name",
+                DataTable customs = DBUnitity.SQLHelper.Query(DBUnitity.SQLHelper.txtConnectionString, "select custom_id from custom where custom_name like @name",
                     new SqlParameter("@name", "%" + strcw + "%")).Tables[0];
                 customcondition = "custom_id in (0" + string.Concat(customs.Rows.Cast<DataRow>().Select(r => "," + Convert.ToInt32(r[0]))) + ") and ";
             }

@@ -180,7 +180,7 @@ namespace BRAVONIA.application
         private string getsalehistory(string date, string managerid)
         {
             string year = Convert.ToDateTime(date).Year.ToString();
-            DataSet ds = SQLHelper.Query(SQLHelper.txtConnecttionString,
+            DataSet ds = SQLHelper.Query(SQLHelper.txtConnectionString,
                 "select product_id,deliver_weight,deliver_date from v_salesub where manager_id=@mid and deliver_date like @year" +
                 " union all select product_id,deliver_weight,deliver_date from v_salesum where manager_id=@mid and deliver_date like @year",
                 new SqlParameter("@mid", managerid), new SqlParameter("@year", year + "-%"));
@@ -192,7 +192,7 @@ namespace BRAVONIA.application
         private string getcsalehistory(string date)
         {
             string year = Convert.ToDateTime(date).Year.ToString();
-            DataSet ds = SQLHelper.Query(SQLHelper.txtConnecttionString,
+            DataSet ds = SQLHelper.Query(SQLHelper.txtConnectionString,
                 "select product_id,sum(deliver_weight) as deliver_weight,deliver_date from v_salesub where deliver_date like @year group by product_id,deliver_date" +
                 " union all select -1,sum(deliver_weight),deliver_date from v_salesum where deliver_date like @year group by deliver_date",
                 new SqlParameter("@year", year + "-%"));

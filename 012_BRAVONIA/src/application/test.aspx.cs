@@ -36,7 +36,7 @@ namespace BRAVONIA.application
         {
             string sReturnVal = "[";
             int i = 0;
-            DataTable dt = SQLHelper.Query(SQLHelper.txtConnecttionString, sql).Tables[0];
+            DataTable dt = SQLHelper.Query(SQLHelper.txtConnectionString, sql).Tables[0];
             if (dt.Rows.Count == 0)
             {
                 //不存在
