@@ -83,8 +83,8 @@ public class HydroLibTests
         Assert.False(DateAnalyzer.IsLeapYear(1900));
         Assert.Equal(29, DateAnalyzer.DaysInAMonth(2024, 2));
         Assert.Equal(366, DateAnalyzer.GetDays(2024));
-        Assert.Equal(61, DateAnalyzer.GetSequenceNumberAccorddingToDate(new DateTime(2024, 3, 1)));
-        Assert.Equal(new DateTime(2023, 3, 1), DateAnalyzer.GetDateAccorddingToSequenceNumber(2023, 60));
+        Assert.Equal(61, DateAnalyzer.GetSequenceNumberAccordingToDate(new DateTime(2024, 3, 1)));
+        Assert.Equal(new DateTime(2023, 3, 1), DateAnalyzer.GetDateAccordingToSequenceNumber(2023, 60));
     }
 
     [Fact]
@@ -197,7 +197,7 @@ public class HydroLibTests
         chart.DrawHaisen(true, true);
         chart.AddMeasuredPearson3Series(new MeasuredPearson3Series("measured", new List<Individual> {
             new Individual(1, 2001, 2500, 10), new Individual(2, 2002, 1000, 50), new Individual(3, 2003, 400, 90) }));
-        chart.AddTheoryPeason3Series(1200, 0.5, 1.0, Color.Red);
+        chart.AddTheoryPearson3Series(1200, 0.5, 1.0, Color.Red);
         string file = Path.GetTempFileName();
         chart.Save(file);
         using (var image = new Bitmap(file))

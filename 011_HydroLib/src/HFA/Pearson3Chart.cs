@@ -326,7 +326,7 @@ namespace HydroLib.HFA
         /// <summary>
         /// 绘制皮尔逊三型理论频率曲线
         /// </summary>
-        public void AddTheoryPeason3Series(double average, double Cv, double Cs, Color color)
+        public void AddTheoryPearson3Series(double average, double Cv, double Cs, Color color)
         {
             // The curve is evaluated only at the 25 labelled frequencies and joined with straight
             // segments.

@@ -79,7 +79,7 @@ namespace HydroLib.Utilities
         /// </summary>
         /// <param name="date">日期</param>
         /// <returns>序号</returns>
-        public static int GetSequenceNumberAccorddingToDate(DateTime date)
+        public static int GetSequenceNumberAccordingToDate(DateTime date)
         {
             int result = 0;
             
@@ -107,7 +107,7 @@ namespace HydroLib.Utilities
         /// <param name="endSequenceNumber">时段终点</param>
         /// <param name="data">时间数据系列</param>
         /// <returns>总流量</returns>
-        public static double CalculateTotalBetweenCertainPrtiod(int startSequenceNumber
+        public static double CalculateTotalBetweenCertainPeriod(int startSequenceNumber
             , int endSequenceNumber, double[] data)
         {
             double result = 0;
@@ -128,7 +128,7 @@ namespace HydroLib.Utilities
         /// <param name="year">输入年份</param>
         /// <param name="sequenceNumber">顺序号</param>
         /// <returns>日期</returns>
-        public static DateTime GetDateAccorddingToSequenceNumber(int year, int sequenceNumber)
+        public static DateTime GetDateAccordingToSequenceNumber(int year, int sequenceNumber)
         {
             // If sequenceNumber is below 1 or above the year's length, no day matches and
             // default(DateTime) is returned.
@@ -175,8 +175,8 @@ namespace HydroLib.Utilities
             {
                 DateTime dateOfMonthBeginning = new DateTime(year, i, 1);
                 DateTime dateOfMonthEnding = new DateTime(year, i, DaysInAMonth(year, i));
-                int sequenceNumberOfDateOfMonthBeginning = GetSequenceNumberAccorddingToDate(dateOfMonthBeginning);
-                int sequenceNumberOfDateOfMonthEnding = GetSequenceNumberAccorddingToDate(dateOfMonthEnding);
+                int sequenceNumberOfDateOfMonthBeginning = GetSequenceNumberAccordingToDate(dateOfMonthBeginning);
+                int sequenceNumberOfDateOfMonthEnding = GetSequenceNumberAccordingToDate(dateOfMonthEnding);
 
                 // Each month is split into days 1-10, 11-20 and 21 to the month end, giving
                 // periods 1..36; 15 February is period 5.
@@ -231,7 +231,7 @@ namespace HydroLib.Utilities
             // [0,0].
             for (int i = 1; i <= sequentialData.Length; i++)
             {
-                DateTime date = GetDateAccorddingToSequenceNumber(year, i);
+                DateTime date = GetDateAccordingToSequenceNumber(year, i);
                 leftIndex = date.Day - 1;
                 rightIndex = date.Month - 1;
 
