@@ -149,11 +149,11 @@ namespace BRAVONIA.application
 		{
 			string info = "true";
 			//验证是否超额
-			string strqureysql = "select d.orderlist_id, l.custom_id,c.max_ordernum,d.product_weight,l.order_valid,l.order_date from" + 
+			string strquerysql = "select d.orderlist_id, l.custom_id,c.max_ordernum,d.product_weight,l.order_valid,l.order_date from" + 
 				" OrderDetail as d inner join orderlist as l on d.orderlist_id=l.order_id inner join custom as c" + 
 				" on c.custom_id=l.custom_id  where d.orderdetail_id=" + SqlNumber(Request.Params["edetailid"].Trim());
 
-			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnectionString,strqureysql).Tables[0];
+			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnectionString,strquerysql).Tables[0];
 
 			if (tableresult.Rows.Count == 0)
 			{				
@@ -233,11 +233,11 @@ namespace BRAVONIA.application
 			string info ="true";
 
 			//2: 查询客户的基本信息、累计订单数，判断订单是否超额
-			string strqureysql = "select l.order_id, l.custom_id,c.max_ordernum,l.order_date from"+ 
+			string strquerysql = "select l.order_id, l.custom_id,c.max_ordernum,l.order_date from"+ 
 				" orderlist as l inner join custom as c on c.custom_id=l.custom_id "+
 				" where l.order_id=" + SqlNumber(Request.Params["eorderid"].Trim());
 
-			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnectionString,strqureysql).Tables[0];
+			DataTable tableresult = SQLHelper.Query(SQLHelper.txtConnectionString,strquerysql).Tables[0];
 
 			if (tableresult.Rows.Count == 0)
 			{				
@@ -377,24 +377,24 @@ namespace BRAVONIA.application
 		{
 			string customerid="0",delicustomerid="0";
 			string info = Request.Params["addsheetdata"].ToString();
-			string[] data,cotainerinfo, cotainerbody;
+			string[] data,containerinfo, containerbody;
 
 			int i;
 
 			data = info.Split('$');
-			cotainerinfo = data[0].Split('#');
-			cotainerbody = data[1].Split('^');
+			containerinfo = data[0].Split('#');
+			containerbody = data[1].Split('^');
 
 			for(i=0;i<4;i++)
 			{
-				if (cotainerinfo[i] == "")
+				if (containerinfo[i] == "")
 				{
 					this.Response.Write("Tidak");
 					return;
 				}				
 			}
 			//1： 验证筛选货号在客户档案中是否存在
-			string strCustomer  = "select custom_id,manager_id,max_ordernum from custom where custom_name='" + cotainerinfo[1].Trim().Replace("'","''") + "'";
+			string strCustomer  = "select custom_id,manager_id,max_ordernum from custom where custom_name='" + containerinfo[1].Trim().Replace("'","''") + "'";
 
 			#region 代码折叠
 			DataTable table;
@@ -432,11 +432,11 @@ namespace BRAVONIA.application
 
 					//计算订票一共的下单量（重量）
 					float count = 0;
-					for(i=0;i<cotainerbody.Length;i++)
+					for(i=0;i<containerbody.Length;i++)
 					{
-						if (cotainerbody[i].Length > 0)
+						if (containerbody[i].Length > 0)
 						{
-							string[] sub = cotainerbody[i].Split('#');
+							string[] sub = containerbody[i].Split('#');
 					
 							if (sub.Length > 3)
 							{
@@ -456,8 +456,8 @@ namespace BRAVONIA.application
 						" values (" +
 						customerid + ","+  delicustomerid + ","+
 						isvalidstr + "," +
-						SqlNumber(cotainerinfo[3]) +
-						",0," + SqlNumber(userid) + ",'" + System.DateTime.Now.ToString() + "','" + cotainerinfo[0].Replace("'","''") + "','" + cotainerinfo[2].Replace("'","''") + "');SELECT SCOPE_IDENTITY();" ;
+						SqlNumber(containerinfo[3]) +
+						",0," + SqlNumber(userid) + ",'" + System.DateTime.Now.ToString() + "','" + containerinfo[0].Replace("'","''") + "','" + containerinfo[2].Replace("'","''") + "');SELECT SCOPE_IDENTITY();" ;
 
 					object orderlistid = SQLHelper.ExecuteScalar(SQLHelper.txtConnectionString, CommandType.Text, insertbody);
 					if (orderlistid == null || orderlistid.ToString() == "")
@@ -469,21 +469,21 @@ namespace BRAVONIA.application
 						if (System.Convert.ToInt64(orderlistid) > 0)
 						{
 							//写入表二
-							string strinertdetail = "";
+							string strinsertdetail = "";
 							int iaffects = 0;
 						
 								
 							// The order is stored only with its lines: without any, or when they fail, it is removed again.
 							try
 							{
-								for(i=0;i<cotainerbody.Length;i++)
+								for(i=0;i<containerbody.Length;i++)
 								{
-									if (cotainerbody[i].Length > 0)
+									if (containerbody[i].Length > 0)
 									{
-										string[] sub = cotainerbody[i].Split('#');
+										string[] sub = containerbody[i].Split('#');
 										if (sub.Length > 8)
 										{
-											strinertdetail += "insert into orderdetail(product_id,product_size,product_color,"+
+											strinsertdetail += "insert into orderdetail(product_id,product_size,product_color,"+
 												"product_weight,product_price,product_saleprice," + 
 												"product_uses,remark,orderlist_id,product_workshop) values("+
 												SqlNumber(sub[0]) + ",'" + 
@@ -496,9 +496,9 @@ namespace BRAVONIA.application
 										}
 									}					
 								}
-								if (strinertdetail.Length > 0)
+								if (strinsertdetail.Length > 0)
 								{
-									iaffects = SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strinertdetail);
+									iaffects = SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, strinsertdetail);
 								}
 							}
 							finally
@@ -508,7 +508,7 @@ namespace BRAVONIA.application
 									SQLHelper.ExecuteNonQuery(SQLHelper.txtConnectionString, CommandType.Text, "delete from orderlist where order_id=@id", new SqlParameter("@id", orderlistid));
 								}
 							}
-							if (strinertdetail.Length > 0)
+							if (strinsertdetail.Length > 0)
 							{
 								if (iaffects > 0)
 								{

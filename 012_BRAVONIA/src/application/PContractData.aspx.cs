@@ -37,7 +37,7 @@ namespace BRAVONIA.application
                     addcontract();
                     break;
                 case "getContranctType":
-                    GetContranctType();
+                    GetContractType();
                     break;
                 case "delcontractbyid":
                     delcontractbyid();
@@ -225,9 +225,9 @@ namespace BRAVONIA.application
         /// <summary>
         /// 获取所有合同类型
         /// </summary>
-        private void GetContranctType()
+        private void GetContractType()
         {
-            Response.Write(Dictionary.GetContranctType());
+            Response.Write(Dictionary.GetContractType());
         }
         #endregion
 

@@ -37,7 +37,7 @@ namespace BRAVONIA.application
             }
         }
 
-        public static string GetContranctType()
+        public static string GetContractType()
         {
             string sqlstr = "select ContractType_id,ContractType_name from ContractType where ContractType_delete=0";
             return GetDic(sqlstr);

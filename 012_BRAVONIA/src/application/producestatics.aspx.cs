@@ -278,15 +278,15 @@ namespace BRAVONIA.application
                 DataTable worktmp = new DBConn().getDataSet(sql).Tables[0];
                 if (worktmp.Rows.Count > 0)
                     {
-                        double proweitght = Convert.ToDouble(worktmp.Rows[0][0].ToString());
-                        if (proweitght >= 100)
+                        double proweight = Convert.ToDouble(worktmp.Rows[0][0].ToString());
+                        if (proweight >= 100)
                         {
-                            result = "{result :\"0\",returnval :\"操作成功,总计生产数量超过订货数量(" + proweitght.ToString() + ")\"}";
+                            result = "{result :\"0\",returnval :\"操作成功,总计生产数量超过订货数量(" + proweight.ToString() + ")\"}";
                             new DBConn().Update("update orderdetail set produce_flag=1 where orderdetail_id=" + oid);
                         }
                         else
                         {
-                            if (proweitght >= -50)
+                            if (proweight >= -50)
                             {
                                 new DBConn().Update("update orderdetail set produce_flag=1 where orderdetail_id=" + oid);
                                 result = "{result :\"1\",returnval :\"生产统计修改成功\"}";
@@ -316,14 +316,14 @@ namespace BRAVONIA.application
                 DataTable worktmp = new DBConn().getDataSet(sql).Tables[0];
                 if (worktmp.Rows.Count > 0)
                 {
-                    double proweitght = Convert.ToDouble(worktmp.Rows[0][0].ToString());
-                    if (proweitght >= 100)
+                    double proweight = Convert.ToDouble(worktmp.Rows[0][0].ToString());
+                    if (proweight >= 100)
                     {
                         new DBConn().Update("update orderdetail set produce_flag=1 where orderdetail_id=" + oid);
                     }
                     else
                     {
-                        if (proweitght >= -50)
+                        if (proweight >= -50)
                         {
                             new DBConn().Update("update orderdetail set produce_flag=1 where orderdetail_id=" + oid);
                         }

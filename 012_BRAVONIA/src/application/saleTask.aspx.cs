@@ -47,7 +47,7 @@ namespace BRAVONIA.application
                         , Convert.ToString(Session["userid"]));
                     break;
                 case "del":
-                    result = detetetask(Request.Params["tid"].ToString());
+                    result = deletetask(Request.Params["tid"].ToString());
                     break;
 
             }
@@ -542,7 +542,7 @@ namespace BRAVONIA.application
         #endregion
 
         #region 删除生产任务单主从表
-        private string detetetask(string taskid)
+        private string deletetask(string taskid)
         {
             taskid = SqlIds(taskid);
             string sql = string.Empty;
