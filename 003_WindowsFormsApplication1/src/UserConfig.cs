@@ -21,7 +21,7 @@ namespace WindowsFormsApplication1
         private static string _AnswerSite;
         private static bool _ExportAnalysis;
         private static bool _AnswerFile;
-        private static bool _ExportAnswerAheets;
+        private static bool _ExportAnswerSheets;
         private static string _AnswerLogo;
         private static string _AnalysisLogo;
         /// <summary>
@@ -100,7 +100,7 @@ namespace WindowsFormsApplication1
         private static bool _RememberPwd;
         private static bool _AutoLanding;
         private static bool _SaveAsPDF; //生成试题时,是否转存为PDF
-        private static bool _MltiplePages; //自动拆分文档页面，生成多个文档
+        private static bool _MultiplePages; //自动拆分文档页面，生成多个文档
 
         #region 批量导出
         private static string _BatchExportSaveDir; //同原文件保存
@@ -129,10 +129,10 @@ namespace WindowsFormsApplication1
             get { return _DisOfficeTab; }
             set { _DisOfficeTab = value; }
         }
-        public static bool MltiplePages
+        public static bool MultiplePages
         {
-            get { return _MltiplePages; }
-            set { _MltiplePages = value; }
+            get { return _MultiplePages; }
+            set { _MultiplePages = value; }
         }
 
         public static string BatchExportSaveDir
@@ -198,10 +198,10 @@ namespace WindowsFormsApplication1
             set { _AnswerFile = value; }
         }
 
-        public static bool ExportAnswerAheets
+        public static bool ExportAnswerSheets
         {
-            get { return _ExportAnswerAheets; }
-            set { _ExportAnswerAheets = value; }
+            get { return _ExportAnswerSheets; }
+            set { _ExportAnswerSheets = value; }
         }
 
         public static bool ThAscending
