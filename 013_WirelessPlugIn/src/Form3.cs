@@ -788,7 +788,7 @@ namespace WirelessPlugIn
         }
         #endregion Tool Download File To Switch
 
-        #region Tool Download Fiel To AP
+        #region Tool Download File To AP
         /// <summary>
         /// Only the other Tool statuses are checked, for the same reason as in
         /// DownLoadFileToSwitch_MouseDown.
@@ -833,7 +833,7 @@ namespace WirelessPlugIn
             }
             this.Cursor = oldCursor;
         }
-        #endregion Tool Download Fiel To AP
+        #endregion Tool Download File To AP
 
         #region Save Changes
         /// <summary>
